@@ -1,0 +1,443 @@
+Imports System.Collections.ObjectModel
+Imports System.Linq
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Media
+Imports System.Xml.Linq
+Imports TaghvimShamsi
+Imports <xmlns="http://tempuri.org/Yadavariha.xsd">
+
+
+Partial Public Class TaghvimMahaneh
+    Inherits UserControl
+
+    Friend WithEvents grdRoozha As Grid
+
+
+    ''' <summary>
+    ''' Places a button for each saved reminder on the 42-day grid that starts at KPaeayn. Each day
+    ''' shows at most two buttons, in the order the passes below reach it. Monthly and yearly dates
+    ''' come from SalEntekhaby and MahEntekhaby, not from s and m.
+    ''' </summary>
+    Private Sub MohasebehYadavariHayMah(ByVal s As Integer, ByVal m As Integer, ByVal KPaeayn As DateTime)
+
+        Dim tarikhFeli As DateTime = KPaeayn
+        Dim ksddmk = XDocument.Load(SubVaFuncEshteraky.FileManKojast & "\Yadavariha\Yadavariha.xml")
+
+
+
+
+        ' The grid holds 42 days, so the last cell is day 41 counted from the first cell, day 0.
+        Dim tarikhPayan = tarikhFeli.AddDays(41)
+        ' The window ends at 23:59:59 on the last grid day, so a reminder timed on that day still
+        ' passes the "<=" tests.
+        Dim tarikhPayan2 As New DateTime(tarikhPayan.Year, tarikhPayan.Month, tarikhPayan.Day, 23, 59, 59)
+
+        SakhtBtnTamamRoozHarRoozEdamehDar(ksddmk, tarikhFeli)
+
+        Dim styleYadavari = CType(Me.FindResource("btnRokhdadYadavariMahaneh"), Style)
+
+        Dim innerTemp As DateTime
+
+
+        ' This query is deferred, so it runs again each time it is enumerated: once inside
+        ' SakhtBtnBedoonTekrarEdamehDar and once in the loop below. Sorting by start date means
+        ' earlier reminders take a day's two visible slots first.
+        Dim qTekrarSefr = From r In ksddmk.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
+            Order By CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) _
+        Where CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Byte) = 0 _
+        AndAlso ((CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli _
+                     AndAlso CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) <= tarikhPayan2) _
+                 OrElse (CType(CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value,  _
+                   Byte), TekrarYadavariEnum) = TekrarYadavariEnum.NamehKhas _
+             AndAlso CType(r.Element(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli))
+
+
+        'Hame Roozhaye tarikh 42 roozeh Ke Yeki Toleyshon Yek Dore Kamel Dare
+        Dim InitialTargetArray As New System.Collections.Specialized.StringCollection
+        ' The key at index i is the grid cell at index i. Keys hold only month, day and year with
+        ' no zero padding, so every lookup must build its key the same way. The time of day never
+        ' affects a match.
+        For counter As Byte = 0 To 41
+            innerTemp = tarikhFeli.AddDays(counter)
+
+            InitialTargetArray.Add("#" & innerTemp.Month & "/" & innerTemp.Day & "/" & innerTemp.Year & "#")
+
+        Next
+        ' IndexOf returns -1 for a date that is not on the grid.
+        Dim indexOfDate As Integer = -1
+
+
+        SakhtBtnBedoonTekrarEdamehDar(qTekrarSefr, InitialTargetArray, styleYadavari)
+
+        ' These are used as the row and column of every button and are set only through
+        ' BargardandanCelYadavari.
+        Dim T As Byte = Nothing
+        Dim h As Byte = Nothing
+
+
+        For Each TekrarSefr In qTekrarSefr
+
+            Select Case TekrarSefr.<Tekrar>.Value
+
+                Case TekrarYadavariEnum.BedoonTekrar
+                    ' A one-off reminder can reach this case only through the query's start-date
+                    ' window, which is why its day is on the grid and the -1 check is skipped.
+                    indexOfDate = InitialTargetArray.IndexOf("#" & CDate(TekrarSefr.<TarikhShoro>.Value).Month & "/" & _
+                                                  CDate(TekrarSefr.<TarikhShoro>.Value).Day & "/" & _
+                                                  CDate(TekrarSefr.<TarikhShoro>.Value).Year & "#")
+
+                    ' Only slots 1 and 2 get a button. Slot 1 marks the first row of the cell as
+                    ' filled and slot 2 marks the second.
+                    If iTaghvim(indexOfDate).TedadBishtar < 2 Then
+                        'Agar Roozaye 2 Radife Yadavari Nashod inja Pas637 nemikonim
+                        If iTaghvim(indexOfDate).TedadBishtar + 1 = 1 Then
+                            iTaghvim(indexOfDate).RadifAvalPor = True
+                        End If
+                        If iTaghvim(indexOfDate).TedadBishtar + 1 = 2 Then
+                            iTaghvim(indexOfDate).RadifDovomPor = True
+                        End If
+                        ' The slot number passed is the count so far plus one, so it is 1 or 2.
+                        BargardandanCelYadavari(indexOfDate, _
+                                                iTaghvim(indexOfDate).TedadBishtar + 1, T, h)
+
+
+                        Dim btnYadavariha As New Button
+                        btnYadavariha.Style = styleYadavari
+                        AddHandler btnYadavariha.Click, AddressOf btnYadavri_Click
+                        btnYadavariha.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehYadavari)
+                        btnYadavariha.Foreground = New SolidColorBrush(My.Settings.RangNevshtehYadavari)
+                        ' A Vazeyat of 1 gets the busy colour as an opacity mask.
+                        If CDbl(TekrarSefr.<Vazeyat>.Value) = 1 Then
+                            btnYadavariha.OpacityMask = New SolidColorBrush(My.Settings.RangBusyYadavari)
+
+                        End If
+
+                        ' Every button shares btnYadavri_Click, so the ID text in Tag is the only
+                        ' thing that tells them apart.
+                        btnYadavariha.Tag = TekrarSefr.<ID>.Value
+                        btnYadavariha.Content = SubVaFunctionEshterakyBaynTaghvimHa.BargardandanNevshtehYadavariha(TekrarSefr, False)
+
+                        ' Columns 0, 7, 14, 21, 28 and 35 get a -1.5 left margin. All other
+                        ' columns keep the margin from the style.
+                        If h = 0 Or h = 7 Or h = 14 Or h = 21 Or h = 28 Or h = 35 Then
+                            btnYadavariha.Margin = New Thickness(-1.5, 0, 0, 0)
+                        End If
+                        Grid.SetColumn(btnYadavariha, h)
+                        Grid.SetRow(btnYadavariha, T)
+                        Grid.SetColumnSpan(btnYadavariha, 1)
+                        grdRoozha.Children.Add(btnYadavariha)
+
+                    End If
+                    ' The count rises even when no button is made, so a value above 2 means the
+                    ' day holds more reminders than it shows.
+                    iTaghvim(indexOfDate).TedadBishtar += 1
+
+                Case TekrarYadavariEnum.NamehKhas
+                    Dim TarikhShoroNamehKhas As DateTime
+                    ' The range is clipped to the grid window on both ends, so only visible days
+                    ' are walked.
+                    If CType(TekrarSefr.<TarikhShoro>.Value, Date) < tarikhFeli Then
+                        TarikhShoroNamehKhas = tarikhFeli
+                    Else
+                        TarikhShoroNamehKhas = CDate(TekrarSefr.<TarikhShoro>.Value)
+                    End If
+                    Dim TarikhPayanNamehKhas As DateTime
+                    If CType(TekrarSefr.<TarikhPayan>.Value, Date) > tarikhPayan2 Then
+                        TarikhPayanNamehKhas = tarikhPayan2
+                    Else
+                        TarikhPayanNamehKhas = CDate(TekrarSefr.<TarikhPayan>.Value)
+                    End If
+
+                    ' The day count is the whole days between the clipped ends plus one. For
+                    ' example, from the first grid day to 23:59:59 on day 41 the span has 41 whole
+                    ' days, giving 42 entries.
+                    Dim query = From r In _
+                                Enumerable.Range(0, ((TarikhPayanNamehKhas - TarikhShoroNamehKhas).Days) + 1) _
+                                Select TarikhShoroNamehKhas.AddDays(r)
+
+                    For Each rooz In query 'Anjamesh
+
+
+                        ' Each day keeps the start's time of day. The key drops the time, so the
+                        ' match is unaffected.
+                        indexOfDate = InitialTargetArray.IndexOf("#" & rooz.Month & "/" & rooz.Day & "/" & rooz.Year & "#")
+
+                        If indexOfDate <> -1 Then
+                            'Agar Roozaye 2 Radife Yadavari Nashod inja Pas637 nemikonim
+                            If iTaghvim(indexOfDate).TedadBishtar < 2 Then
+                                If iTaghvim(indexOfDate).TedadBishtar + 1 = 1 Then
+                                    iTaghvim(indexOfDate).RadifAvalPor = True
+                                End If
+                                If iTaghvim(indexOfDate).TedadBishtar + 1 = 2 Then
+                                    iTaghvim(indexOfDate).RadifDovomPor = True
+                                End If
+                                BargardandanCelYadavari(indexOfDate, _
+                                                        iTaghvim(indexOfDate).TedadBishtar + 1, T, h)
+
+                                Dim btnYadavariha As New Button
+                                btnYadavariha.Style = styleYadavari
+                                AddHandler btnYadavariha.Click, AddressOf btnYadavri_Click
+                                btnYadavariha.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehYadavari)
+                                btnYadavariha.Foreground = New SolidColorBrush(My.Settings.RangNevshtehYadavari)
+                                If CDbl(TekrarSefr.<Vazeyat>.Value) = 1 Then
+                                    btnYadavariha.OpacityMask = New SolidColorBrush(My.Settings.RangBusyYadavari)
+                                End If
+
+                                btnYadavariha.Tag = TekrarSefr.<ID>.Value
+                                btnYadavariha.Content = SubVaFunctionEshterakyBaynTaghvimHa.BargardandanNevshtehYadavariha(TekrarSefr, False)
+
+                                If h = 0 Or h = 7 Or h = 14 Or h = 21 Or h = 28 Or h = 35 Then
+                                    btnYadavariha.Margin = New Thickness(-1.5, 0, 0, 0)
+                                End If
+                                Grid.SetColumn(btnYadavariha, h)
+                                Grid.SetRow(btnYadavariha, T)
+                                Grid.SetColumnSpan(btnYadavariha, 1)
+                                grdRoozha.Children.Add(btnYadavariha)
+
+                            End If
+                            iTaghvim(indexOfDate).TedadBishtar += 1
+                        End If
+                    Next
+            End Select
+
+
+
+        Next
+        'EnhesarDarVorodiPas
+        qTekrarSefr = Nothing
+
+
+        ' Only the end date is filtered here. Each case below checks the start date in its own
+        ' way.
+        Dim qHarAsbooe = From r In ksddmk.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
+                    Order By CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) _
+        Where CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Byte) >= 2 _
+        AndAlso CType(r.Element(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli
+
+        For Each TekrarAsbooei In qHarAsbooe
+
+            Select Case TekrarAsbooei.<Tekrar>.Value
+
+                Case TekrarYadavariEnum.HarHaftehYekBar
+                    Dim TarikhShoroAsbooei As DateTime = CDate(TekrarAsbooei.<TarikhShoro>.Value)
+                    ' Counting from Saturday, 1 is Saturday and 7 is Friday.
+                    Dim RooziAzHaftee As Byte = Weekday(CDate(TekrarAsbooei.<TarikhShoro>.Value), Microsoft.VisualBasic.FirstDayOfWeek.Saturday)
+
+
+                    Dim TarikhPayanAsbooei As DateTime
+                    If CDate(TekrarAsbooei.<TarikhPayan>.Value) > tarikhPayan2 Then
+                        TarikhPayanAsbooei = tarikhPayan2
+                    Else
+                        TarikhPayanAsbooei = CDate(TekrarAsbooei.<TarikhPayan>.Value)
+                    End If
+
+
+                    Try
+                        ' The walk starts at the reminder's real start, which may be well before
+                        ' the grid, and those early days simply miss in IndexOf. Using .Date on
+                        ' both ends keeps the final day when the end time is earlier than the
+                        ' start time. If the start is after the clipped end, the count is
+                        ' negative, Enumerable.Range throws, and the empty Catch skips this
+                        ' reminder.
+                        Dim queryAsbooei = From r In _
+                                   Enumerable.Range(0, ((TarikhPayanAsbooei.Date - TarikhShoroAsbooei.Date).Days + 1)) _
+                            Select TarikhShoroAsbooei.AddDays(r)
+
+                        For Each King In queryAsbooei
+                            ' Only days on the same weekday as the first occurrence are placed.
+                            If Weekday(King, Microsoft.VisualBasic.FirstDayOfWeek.Saturday) = RooziAzHaftee Then
+
+                                indexOfDate = InitialTargetArray.IndexOf("#" & King.Month & "/" & King.Day & "/" & King.Year & "#")
+
+                                If indexOfDate <> -1 Then
+                                    'Agar Roozaye 2 Radife Yadavari Nashod inja Pas637 nemikonim
+                                    If iTaghvim(indexOfDate).TedadBishtar < 2 Then
+                                        If iTaghvim(indexOfDate).TedadBishtar + 1 = 1 Then
+                                            iTaghvim(indexOfDate).RadifAvalPor = True
+                                        End If
+                                        If iTaghvim(indexOfDate).TedadBishtar + 1 = 2 Then
+                                            iTaghvim(indexOfDate).RadifDovomPor = True
+                                        End If
+                                        BargardandanCelYadavari(indexOfDate, _
+                                                                iTaghvim(indexOfDate).TedadBishtar + 1, T, h)
+
+                                        Dim btnYadavariha As New Button
+                                        btnYadavariha.Style = styleYadavari
+                                        AddHandler btnYadavariha.Click, AddressOf btnYadavri_Click
+                                        btnYadavariha.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehYadavari)
+                                        btnYadavariha.Foreground = New SolidColorBrush(My.Settings.RangNevshtehYadavari)
+                                        If CDbl(TekrarAsbooei.<Vazeyat>.Value) = 1 Then
+                                            btnYadavariha.OpacityMask = New SolidColorBrush(My.Settings.RangBusyYadavari)
+
+                                        End If
+
+                                        btnYadavariha.Tag = TekrarAsbooei.<ID>.Value
+                                        btnYadavariha.Content = SubVaFunctionEshterakyBaynTaghvimHa.BargardandanNevshtehYadavariha(TekrarAsbooei, False)
+
+                                        If h = 0 Or h = 7 Or h = 14 Or h = 21 Or h = 28 Or h = 35 Then
+                                            btnYadavariha.Margin = New Thickness(-1.5, 0, 0, 0)
+                                        End If
+                                        Grid.SetColumn(btnYadavariha, h)
+                                        Grid.SetRow(btnYadavariha, T)
+                                        Grid.SetColumnSpan(btnYadavariha, 1)
+                                        grdRoozha.Children.Add(btnYadavariha)
+
+
+
+                                    End If
+                                    iTaghvim(indexOfDate).TedadBishtar += 1
+                                End If
+                            End If
+                        Next
+                    Catch ex As Exception
+                    End Try
+
+                Case TekrarYadavariEnum.Harmah
+
+                    ' The repeat keeps the Shamsi day of the month from the start date and moves
+                    ' it into the selected month.
+                    Dim ruz As Byte = TaghvimShamsi.Shamsi.GetDayOfMonth(CDate(TekrarAsbooei.<TarikhShoro>.Value))
+
+                    Try
+                        ' An exception from the conversion or from the date fields is written to
+                        ' debug output, and the reminder is left off for this month.
+                        innerTemp = DateConvertor.ShamsiToMiladi(SalEntekhaby, MahEntekhaby, ruz)
+                        Dim TarikhPayanMah As DateTime = CDate(TekrarAsbooei.<TarikhPayan>.Value)
+                        ' The limits are compared by calendar date only, and both are inclusive.
+                        If (innerTemp > New DateTime(TarikhPayanMah.Year, TarikhPayanMah.Month, TarikhPayanMah.Day)) = True Then
+                            Continue For
+                        End If
+                        Dim TarikhShoroMah As DateTime = CDate(TekrarAsbooei.<TarikhShoro>.Value)
+                        If (innerTemp < New DateTime(TarikhShoroMah.Year, TarikhShoroMah.Month, TarikhShoroMah.Day)) = True Then
+                            Continue For
+                        End If
+
+                        indexOfDate = InitialTargetArray.IndexOf("#" & innerTemp.Month & "/" & innerTemp.Day & "/" & innerTemp.Year & "#")
+
+                        If indexOfDate <> -1 Then
+                            'Agar Roozaye 2 Radife Yadavari Nashod inja Pas637 nemikonim
+                            If iTaghvim(indexOfDate).TedadBishtar < 2 Then
+                                If iTaghvim(indexOfDate).TedadBishtar + 1 = 1 Then
+                                    iTaghvim(indexOfDate).RadifAvalPor = True
+                                End If
+                                If iTaghvim(indexOfDate).TedadBishtar + 1 = 2 Then
+                                    iTaghvim(indexOfDate).RadifDovomPor = True
+                                End If
+                                BargardandanCelYadavari(indexOfDate, _
+                                                        iTaghvim(indexOfDate).TedadBishtar + 1, T, h)
+
+                                Dim btnYadavariha As New Button
+                                btnYadavariha.Style = styleYadavari
+                                AddHandler btnYadavariha.Click, AddressOf btnYadavri_Click
+                                btnYadavariha.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehYadavari)
+                                btnYadavariha.Foreground = New SolidColorBrush(My.Settings.RangNevshtehYadavari)
+                                If CDbl(TekrarAsbooei.<Vazeyat>.Value) = 1 Then
+                                    btnYadavariha.OpacityMask = New SolidColorBrush(My.Settings.RangBusyYadavari)
+                                End If
+
+                                btnYadavariha.Tag = TekrarAsbooei.<ID>.Value
+                                btnYadavariha.Content = SubVaFunctionEshterakyBaynTaghvimHa.BargardandanNevshtehYadavariha(TekrarAsbooei, False)
+
+                                If h = 0 Or h = 7 Or h = 14 Or h = 21 Or h = 28 Or h = 35 Then
+                                    btnYadavariha.Margin = New Thickness(-1.5, 0, 0, 0)
+                                End If
+                                Grid.SetColumn(btnYadavariha, h)
+                                Grid.SetRow(btnYadavariha, T)
+                                Grid.SetColumnSpan(btnYadavariha, 1)
+                                grdRoozha.Children.Add(btnYadavariha)
+
+                            End If
+
+                            iTaghvim(indexOfDate).TedadBishtar += 1
+                        End If
+                    Catch ex As Exception
+                        Diagnostics.Debug.WriteLine("تاریخ معتبر نیست در هر ماه")
+
+                    End Try
+
+                Case TekrarYadavariEnum.HarSal
+
+                    ' The repeat keeps the Shamsi month and day from the start date and moves them
+                    ' into SalEntekhaby.
+                    Dim ruz As Byte = TaghvimShamsi.Shamsi.GetDayOfMonth(CDate(TekrarAsbooei.<TarikhShoro>.Value))
+                    Dim mah As Byte = TaghvimShamsi.Shamsi.GetMonth(CDate(TekrarAsbooei.<TarikhShoro>.Value))
+
+                    Try
+
+                        ' An exception here is written to debug output, and the reminder is left
+                        ' off for this year.
+                        innerTemp = DateConvertor.ShamsiToMiladi(SalEntekhaby, _
+                                        mah, ruz)
+
+                        Dim TarikhPayanMah As DateTime = CDate(TekrarAsbooei.<TarikhPayan>.Value)
+                        ' The limits are compared by calendar date only, and both are inclusive.
+                        If (innerTemp > New DateTime(TarikhPayanMah.Year, TarikhPayanMah.Month, TarikhPayanMah.Day)) = True Then
+                            Continue For
+                        End If
+                        Dim TarikhShoroMah As DateTime = CDate(TekrarAsbooei.<TarikhShoro>.Value)
+                        If (innerTemp < New DateTime(TarikhShoroMah.Year, TarikhShoroMah.Month, TarikhShoroMah.Day)) = True Then
+                            Continue For
+                        End If
+                        indexOfDate = InitialTargetArray.IndexOf("#" & innerTemp.Month & "/" & innerTemp.Day & "/" & innerTemp.Year & "#")
+
+                        If indexOfDate <> -1 Then
+                            'Agar Roozaye 2 Radife Yadavari Nashod inja Pas637 nemikonim
+                            If iTaghvim(indexOfDate).TedadBishtar < 2 Then
+                                If iTaghvim(indexOfDate).TedadBishtar + 1 = 1 Then
+                                    iTaghvim(indexOfDate).RadifAvalPor = True
+                                End If
+                                If iTaghvim(indexOfDate).TedadBishtar + 1 = 2 Then
+                                    iTaghvim(indexOfDate).RadifDovomPor = True
+                                End If
+                                BargardandanCelYadavari(indexOfDate, _
+                                                        iTaghvim(indexOfDate).TedadBishtar + 1, T, h)
+
+                                Dim btnYadavariha As New Button
+                                btnYadavariha.Style = styleYadavari
+                                AddHandler btnYadavariha.Click, AddressOf btnYadavri_Click
+                                btnYadavariha.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehYadavari)
+                                btnYadavariha.Foreground = New SolidColorBrush(My.Settings.RangNevshtehYadavari)
+                                If CDbl(TekrarAsbooei.<Vazeyat>.Value) = 1 Then
+                                    btnYadavariha.OpacityMask = New SolidColorBrush(My.Settings.RangBusyYadavari)
+                                End If
+
+                                btnYadavariha.Tag = TekrarAsbooei.<ID>.Value
+                                btnYadavariha.Content = SubVaFunctionEshterakyBaynTaghvimHa.BargardandanNevshtehYadavariha(TekrarAsbooei, False)
+
+                                If h = 0 Or h = 7 Or h = 14 Or h = 21 Or h = 28 Or h = 35 Then
+                                    btnYadavariha.Margin = New Thickness(-1.5, 0, 0, 0)
+                                End If
+                                Grid.SetColumn(btnYadavariha, h)
+                                Grid.SetRow(btnYadavariha, T)
+                                Grid.SetColumnSpan(btnYadavariha, 1)
+                                grdRoozha.Children.Add(btnYadavariha)
+
+                            End If
+
+                            iTaghvim(indexOfDate).TedadBishtar += 1
+                        End If
+                    Catch ex As Exception
+                        Diagnostics.Debug.WriteLine("تاریخ معتبر نیست در هر سالانه")
+
+                    End Try
+
+
+            End Select
+
+        Next
+        'EnhesarDarVorodiPas
+        tarikhPayan = Nothing
+        InitialTargetArray = Nothing
+        tarikhPayan2 = Nothing
+        qTekrarSefr = Nothing
+        ksddmk = Nothing
+
+
+        ' This forces a full collection every time the month's reminders are rebuilt.
+        GC.Collect()
+
+
+    End Sub
+
+End Class
