@@ -3,6 +3,8 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Xml
 Imports System.Xml.Linq
+Imports <xmlns="urn:schemas-microsoft-com:office:spreadsheet">
+Imports <xmlns:ss="urn:schemas-microsoft-com:office:spreadsheet">
 
 Partial Public Class ExportShomareh : Inherits System.Windows.Window
     Private Sub ExportToSpreadSheet()

@@ -499,4 +499,28 @@ Namespace ServiceSunCal
         End Property
     End Class
     
+    Public Delegate Sub GerftanEtelaatKarbarCompletedEventHandler(ByVal sender As Object, ByVal e As GerftanEtelaatKarbarCompletedEventArgs)
+    
+    Public Delegate Sub ErsalSMSTakiCompletedEventHandler(ByVal sender As Object, ByVal e As ErsalSMSTakiCompletedEventArgs)
+    
+    Public Delegate Sub ErsalSMSTakiZamanDarCompletedEventHandler(ByVal sender As Object, ByVal e As ErsalSMSTakiZamanDarCompletedEventArgs)
+    
+    Public Delegate Sub ErsalSMSGoroohyCompletedEventHandler(ByVal sender As Object, ByVal e As ErsalSMSGoroohyCompletedEventArgs)
+    
+    Public Delegate Sub ErsalSMSGoroohyZamanDarCompletedEventHandler(ByVal sender As Object, ByVal e As ErsalSMSGoroohyZamanDarCompletedEventArgs)
+    
+    Public Delegate Sub HazfSMSCompletedEventHandler(ByVal sender As Object, ByVal e As HazfSMSCompletedEventArgs)
+    
+    Public Delegate Sub NatijehSMSCompletedEventHandler(ByVal sender As Object, ByVal e As NatijehSMSCompletedEventArgs)
+    
+    Public Delegate Sub NatijehSMSZamanDarCompletedEventHandler(ByVal sender As Object, ByVal e As NatijehSMSZamanDarCompletedEventArgs)
+    
+    Public Delegate Sub BazyabiRamzOboorCompletedEventHandler(ByVal sender As Object, ByVal e As BazyabiRamzOboorCompletedEventArgs)
+    
+    Public Delegate Sub TavizRamzOboorCompletedEventHandler(ByVal sender As Object, ByVal e As TavizRamzOboorCompletedEventArgs)
+    
+    Public Delegate Sub MoaarefiCompletedEventHandler(ByVal sender As Object, ByVal e As MoaarefiCompletedEventArgs)
+    
+    Public Delegate Sub ErsalBazkhordCompletedEventHandler(ByVal sender As Object, ByVal e As ErsalBazkhordCompletedEventArgs)
+    
 End Namespace

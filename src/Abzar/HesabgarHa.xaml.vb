@@ -706,3 +706,12 @@ out:
 #End Region
 
 End Class
+
+''' <summary>
+''' One day of the shift roster: its weekday name, its shift letter and its Shamsi date.
+''' </summary>
+Public Class ShiftKariItem
+    Public Property RoozHafteh As String
+    Public Property Shift As String
+    Public Property Tarikh As String
+End Class

@@ -45,10 +45,6 @@ Partial Public Class TaghvimMahaneh
 
 #Region "Propertyhaye Commandha"
 
-    Private TaghvimSalaneh As RoutedCommand
-    Private BoroBeEmrooz As RoutedCommand
-    Private MahGhabl As RoutedCommand
-    Private MahBaad As RoutedCommand
 
 #End Region
 

@@ -5,36 +5,6 @@ Imports System.Windows.Media
 Partial Public Class TaghvimRoozaneh
     Inherits System.Windows.Controls.UserControl
 
-    Friend WithEvents mnuTaghvimMahaneh As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuTaghvimSalaneh As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuBoroBeEmrooz As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuRoozQabl As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuRoozBaad As System.Windows.Controls.MenuItem
-    Friend WithEvents EffectPage_BeginStoryboard As System.Windows.Media.Animation.BeginStoryboard
-    Friend WithEvents grdMain As System.Windows.Controls.Grid
-    Friend WithEvents grdControlVaHafteh As System.Windows.Controls.Grid
-    Friend WithEvents grdVaHafteh As System.Windows.Controls.Grid
-    Friend WithEvents btnGhably As System.Windows.Controls.Button
-    Friend WithEvents btnBaady As System.Windows.Controls.Button
-    Friend WithEvents lblTarikh1 As System.Windows.Controls.Label
-    Friend WithEvents lblTarikh2 As System.Windows.Controls.Label
-    Friend WithEvents lblChandShanbeh1 As System.Windows.Controls.Label
-    Friend WithEvents lblChandShanbeh2 As System.Windows.Controls.Label
-    Friend WithEvents grdRoozha As System.Windows.Controls.Grid
-    Friend WithEvents grd1TamamRooz As System.Windows.Controls.Grid
-    Friend WithEvents grd1TamamRoozContent As System.Windows.Controls.Grid
-    Friend WithEvents ScrollViewer1 As System.Windows.Controls.ScrollViewer
-    Friend WithEvents grd1 As System.Windows.Controls.Grid
-    Friend WithEvents grd2TamamRooz As System.Windows.Controls.Grid
-    Friend WithEvents grd2TamamRoozContent As System.Windows.Controls.Grid
-    Friend WithEvents ScrollViewer2 As System.Windows.Controls.ScrollViewer
-    Friend WithEvents grd2 As System.Windows.Controls.Grid
-    Friend WithEvents Wiki As System.Windows.Controls.Primitives.Popup
-    Friend WithEvents grdWiki As System.Windows.Controls.Grid
-    Friend WithEvents imgWiki As System.Windows.Controls.Image
-    Friend WithEvents txtbBishtar As System.Windows.Controls.TextBlock
-    Friend WithEvents txtbBastan As System.Windows.Controls.TextBlock
-    Friend WithEvents fdrWiki As System.Windows.Controls.FlowDocumentReader
 
     ''' <summary>
     ''' These colours are read from settings when the control is created. A change made through the

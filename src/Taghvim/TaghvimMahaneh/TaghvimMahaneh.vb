@@ -352,7 +352,7 @@ Partial Public Class TaghvimMahaneh
                             iTaghvim(indexOfDate).TedadBishtar += 1
                         End If
                     Catch ex As Exception
-                        Diagnostics.Debug.WriteLine("تاریخ معتبر نیست در هر ماه")
+                        System.Diagnostics.Debug.WriteLine("تاریخ معتبر نیست در هر ماه")
 
                     End Try
 
@@ -418,7 +418,7 @@ Partial Public Class TaghvimMahaneh
                             iTaghvim(indexOfDate).TedadBishtar += 1
                         End If
                     Catch ex As Exception
-                        Diagnostics.Debug.WriteLine("تاریخ معتبر نیست در هر سالانه")
+                        System.Diagnostics.Debug.WriteLine("تاریخ معتبر نیست در هر سالانه")
 
                     End Try
 
