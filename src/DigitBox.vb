@@ -24,4 +24,27 @@ Public Class DigitBox
         If Not e.Text.All(AddressOf Char.IsDigit) Then e.Handled = True
         MyBase.OnPreviewTextInput(e)
     End Sub
+
+    ''' <summary>
+    ''' Space never reaches PreviewTextInput in a TextBox, so it is refused here.
+    ''' </summary>
+    Protected Overrides Sub OnPreviewKeyDown(ByVal e As KeyEventArgs)
+        If e.Key = Key.Space Then e.Handled = True
+        MyBase.OnPreviewKeyDown(e)
+    End Sub
+
+    ''' <summary>
+    ''' Digits typed on the Persian layout are kept as Latin digits, which MobileMotabar and the
+    ''' number checks read; the pages' TextChanged handlers then see the converted text.
+    ''' </summary>
+    Protected Overrides Sub OnTextChanged(ByVal e As TextChangedEventArgs)
+        Dim latin As String = AdadFasToFa(Text)
+        If latin <> Text Then
+            Dim c As Integer = CaretIndex
+            Text = latin
+            CaretIndex = c
+            Exit Sub
+        End If
+        MyBase.OnTextChanged(e)
+    End Sub
 End Class

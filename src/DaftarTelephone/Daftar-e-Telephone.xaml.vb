@@ -328,9 +328,9 @@ Public Class Daftar_e_Telephone
     End Sub
 
     Private Sub mnuImportShomareh_Click(sender As Object, e As RoutedEventArgs) Handles mnuImportShomareh.Click
-        ' Parent must be a Window for this cast. The list reloads only when the dialog returns
-        ' True.
-        Dim OK As New ImportShomareh With {.Owner = CType(Parent, Window)}
+        ' The page sits in the main window's Frame, so its window is found through GetWindow.
+        ' The list reloads only when the dialog returns True.
+        Dim OK As New ImportShomareh With {.Owner = Window.GetWindow(Me)}
         If OK.ShowDialog Then
             Dim xdp As XmlDataProvider = CType(FindResource("xmlDP"), XmlDataProvider)
             xdp.Refresh()
@@ -339,7 +339,7 @@ Public Class Daftar_e_Telephone
     End Sub
 
     Private Sub mnuExportShomareh_Click(sender As Object, e As RoutedEventArgs) Handles mnuExportShomareh.Click
-        Dim OK As New ExportShomareh With {.Owner = CType(Parent, Window)}
+        Dim OK As New ExportShomareh With {.Owner = Window.GetWindow(Me)}
         OK.ShowDialog()
     End Sub
 
