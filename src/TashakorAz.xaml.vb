@@ -15,6 +15,13 @@ Public Class TashakorAz
         End Try
     End Sub
 
+    Private Sub btnKhorooj_Click(sender As Object, e As RoutedEventArgs) Handles btnKhorooj.Click
+        Try
+            DialogResult = False
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Private Sub TashakorAz_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         BottomToTopMarquee()
     End Sub

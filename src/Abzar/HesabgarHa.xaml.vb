@@ -560,8 +560,9 @@ nextcount:
         Dim ListaTarikhhayShiftkari As List(Of ShiftKariItem) = MohasebehShiftKari(cmbShiftType.SelectedIndex, txtTedadRoozDoorehShift.Text, txtTedadRoozEsterahatDooreh.Text, RoozAz, RoozTa)
 
         Dim prevwindow As New PrintPreview
-        ' Owner takes a Window, so the control's direct parent must be a Window here.
-        prevwindow.Owner = Me.Parent
+        ' Owner takes a Window. This page sits in the tools page's Frame, so the window holding
+        ' it is used rather than its Parent.
+        prevwindow.Owner = System.Windows.Window.GetWindow(Me)
         prevwindow.Document = XLinqToFlowDoc(ListaTarikhhayShiftkari)
         prevwindow.ShowDialog()
 

@@ -35,15 +35,15 @@ Partial Public Class Darbareh
 
     Private Sub btnMoarrefyBarnameh_Click(sender As Object, e As RoutedEventArgs) Handles btnMoarrefyBarnameh.Click
         Dim Moarrefy = New MoarrefyBeDoostan
-        ' Parent must be a Window or Nothing; any other parent makes CType throw before the dialog
-        ' opens.
-        Moarrefy.Owner = CType(Parent, Window)
+        ' The page sits in the main window's Frame, so the owner is the window holding it, not
+        ' its Parent.
+        Moarrefy.Owner = Window.GetWindow(Me)
         Moarrefy.ShowDialog()
     End Sub
 
     Private Sub btnErsalBazkhord_Click(sender As Object, e As RoutedEventArgs) Handles btnErsalBazkhord.Click
         Dim Bazkhord = New ErsalBazkhord
-        Bazkhord.Owner = CType(Parent, Window)
+        Bazkhord.Owner = Window.GetWindow(Me)
         Bazkhord.ShowDialog()
     End Sub
 

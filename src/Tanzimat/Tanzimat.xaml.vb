@@ -727,9 +727,9 @@ Public Class Tanzimat
         Dim TaghirRngWin As New TaghirRang
 
         Dim btnTaghirDahande As Button = sender
-        ' Parent is assigned as Owner here and for every dialog on this page, so this control is
-        ' expected to sit directly in a Window.
-        TaghirRngWin.Owner = Parent
+        ' The window holding the page owns this and every dialog on this page. The page sits in
+        ' the main window's Frame, so its Parent is not a Window.
+        TaghirRngWin.Owner = Window.GetWindow(Me)
         TaghirRngWin.RangZamineh = CType(btnTaghirDahande.BorderBrush, SolidColorBrush).Color
 
         TaghirRngWin.RangNevshteh = CType(btnTaghirDahande.Foreground, SolidColorBrush).Color
@@ -786,7 +786,7 @@ Public Class Tanzimat
     Private Sub btnRangHayTaghvim_Click(sender As Object, e As RoutedEventArgs) Handles btnRangHayTaghvim.Click
 
         Dim TaghirRang As New TaghirRangHayTaghvim
-        TaghirRang.Owner = Parent
+        TaghirRang.Owner = Window.GetWindow(Me)
 
         TaghirRang.ShowDialog()
         If TaghirRang.DialogResult = True Then
@@ -814,7 +814,7 @@ Public Class Tanzimat
 
         If cmbShahrOwghatSahree.SelectedIndex = cmbShahrOwghatSahree.Items.Count - 1 Then
             Dim TagheirShahr As New ModiryatShahrHa
-            TagheirShahr.Owner = Parent
+            TagheirShahr.Owner = Window.GetWindow(Me)
 
             If TagheirShahr.ShowDialog = True Then AvardanShahrHa()
 
@@ -958,7 +958,7 @@ Public Class Tanzimat
     Private Sub btnLogin_Click(sender As Object, e As RoutedEventArgs) Handles btnLogin.Click
 
         Dim LoginView As New Login With {.WindowStartupLocation = Windows.WindowStartupLocation.CenterScreen}
-        LoginView.Owner = Parent
+        LoginView.Owner = Window.GetWindow(Me)
         LoginView.ShowDialog()
 
     End Sub
@@ -966,20 +966,20 @@ Public Class Tanzimat
     Private Sub btnNamyeshEtealaatHesab_Click(sender As Object, e As RoutedEventArgs) Handles btnNamyeshEtealaatHesab.Click
 
         Dim EtelaatHesabWindow As New EtelaatHesab
-        EtelaatHesabWindow.Owner = Parent
+        EtelaatHesabWindow.Owner = Window.GetWindow(Me)
         EtelaatHesabWindow.ShowDialog()
 
     End Sub
 
     Private Sub btnTaghirRamzOboor_Click(sender As Object, e As RoutedEventArgs) Handles btnTaghirRamzOboor.Click
         Dim TaghierRamzWindow As New TaghirRamzOboor
-        TaghierRamzWindow.Owner = Parent
+        TaghierRamzWindow.Owner = Window.GetWindow(Me)
         TaghierRamzWindow.ShowDialog()
     End Sub
 
     Private Sub btnBaziabiRamzOboor_Click(sender As Object, e As RoutedEventArgs) Handles btnBaziabiRamzOboor.Click
         Dim BazyabiWindow As New BazyabiRamzOboor
-        BazyabiWindow.Owner = Parent
+        BazyabiWindow.Owner = Window.GetWindow(Me)
         BazyabiWindow.ShowDialog()
     End Sub
 
@@ -1004,7 +1004,7 @@ Public Class Tanzimat
     Private Sub btnImportFromGooCal_Click(sender As Object, e As RoutedEventArgs) Handles btnImportFromGooCal.Click
 
         Dim ImportGooCalWindow As New ImportFromGoogleCalendar
-        ImportGooCalWindow.Owner = Parent
+        ImportGooCalWindow.Owner = Window.GetWindow(Me)
         ImportGooCalWindow.ShowDialog()
 
     End Sub
@@ -1242,7 +1242,7 @@ Public Class Tanzimat
     Private Sub btnRokhdadhayEntekhaby_Click(sender As Object, e As RoutedEventArgs) Handles btnRokhdadhayEntekhaby.Click
 
         Dim EntekhabRokhdadHaItem As New EntekhabRokhdadHa
-        EntekhabRokhdadHaItem.Owner = Parent
+        EntekhabRokhdadHaItem.Owner = Window.GetWindow(Me)
         EntekhabRokhdadHaItem.ShowDialog()
 
     End Sub
@@ -1250,7 +1250,7 @@ Public Class Tanzimat
     Private Sub btnTatyliha_Click(sender As Object, e As RoutedEventArgs) Handles btnTatyliha.Click
 
         Dim TatyliHaItem As New TatyliHa
-        TatyliHaItem.Owner = Parent
+        TatyliHaItem.Owner = Window.GetWindow(Me)
         TatyliHaItem.ShowDialog()
 
     End Sub
