@@ -60,8 +60,8 @@ Partial Public Class TaghvimRoozaneh
             Debug.WriteLine(tozih.<Onvan>.Value)
             ' Tekrar 0 and 1 need no further test because the date range filter already holds.
             ' Type 2 matches weekday, 3 the day of the Shamsi month, and 4 both day and month.
-            ' Cases 3 and 4 read RoozEntekhaby and MahEntekhaby rather than s, m and r, so
-            ' those fields must already hold the day being drawn.
+            ' Cases 3 and 4 compare with r and m, the Shamsi day and month being drawn, which
+            ' for grd2 is the day after RoozEntekhaby.
             Select Case tozih.<Tekrar>.Value
                 Case 0, 1
                     iTaghvim.Add(New InfoTaghvimRoozaneh(tozih.<ID>.Value, tozih.<Onvan>.Value, 0, 0, 0, tozih.<Vazeyat>.Value))
@@ -74,13 +74,13 @@ Partial Public Class TaghvimRoozaneh
                     End If
                 Case 3
                     Dim roozMah As Byte = TaghvimShamsi.Shamsi.GetDayOfMonth((CDate(tozih.<TarikhShoro>.Value)))
-                    If RoozEntekhaby = roozMah Then
+                    If r = roozMah Then
                         iTaghvim.Add(New InfoTaghvimRoozaneh(tozih.<ID>.Value, tozih.<Onvan>.Value, 0, 0, 0, tozih.<Vazeyat>.Value))
                     End If
                 Case 4
                     Dim rooz As Byte = TaghvimShamsi.Shamsi.GetDayOfMonth((CDate(tozih.<TarikhShoro>.Value)))
                     Dim mah As Byte = TaghvimShamsi.Shamsi.GetMonth((CDate(tozih.<TarikhShoro>.Value)))
-                    If RoozEntekhaby = rooz AndAlso MahEntekhaby = mah Then
+                    If r = rooz AndAlso m = mah Then
                         iTaghvim.Add(New InfoTaghvimRoozaneh(tozih.<ID>.Value, tozih.<Onvan>.Value, 0, 0, 0, tozih.<Vazeyat>.Value))
                     End If
             End Select
@@ -437,7 +437,7 @@ Partial Public Class TaghvimRoozaneh
 
         'برحسب ردیف بندی انجام شده ممکن ایت در یک ردیف چند یادآوری باشد برای هر یادآوری یک سلول لازم است
         Dim sotoonMotaneghyerYadavari As New Collection(Of InfoRadifhaDarTaghvimRoozaneh)
-        ' One entry per slot, indexes 0 to 311. Any reminder whose RadifShoro + TosehRadif - 1
+        ' One entry per slot, indexes 0 to 311. Any reminder whose RadifShoro + TosehRadif
         ' reaches 312 or more makes Item(i) below throw.
         For i As Integer = 0 To 311
             sotoonMotaneghyerYadavari.Add(New InfoRadifhaDarTaghvimRoozaneh(i, 0, False, False))
@@ -447,10 +447,11 @@ Partial Public Class TaghvimRoozaneh
 
             Debug.WriteLine(itm.ToString)
             Dim sh As Integer = itm.RadifShoro
-            ' This is the last slot covered. Example: RadifShoro 10 and TosehRadif 3 mark
-            ' slots 10, 11 and 12. With TosehRadif 0, sp is below sh and the reminder marks no
-            ' slot.
-            Dim sp As Integer = itm.RadifShoro + itm.TosehRadif - 1
+            ' This is the last slot covered, the last row its button spans. Example: RadifShoro
+            ' 10 and TosehRadif 2 mark slots 10, 11 and 12. With TosehRadif 0 the reminder marks
+            ' its own slot only, and unless another reminder shares it that slot gets a
+            ' one-row container below.
+            Dim sp As Integer = itm.RadifShoro + itm.TosehRadif
             For i As Integer = sh To sp
                 'i را به عنوان شماره ردیف و ستون در نظر می گیریم
                 Dim radif As InfoRadifhaDarTaghvimRoozaneh = sotoonMotaneghyerYadavari.Item(i)

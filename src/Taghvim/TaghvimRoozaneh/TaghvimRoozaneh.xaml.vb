@@ -1,7 +1,10 @@
 Imports System.ComponentModel
 Imports System.Globalization
+Imports System.Windows
+Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media
+Imports <xmlns="http://tempuri.org/Rokhdadha.xsd">
 Partial Public Class TaghvimRoozaneh
     Inherits System.Windows.Controls.UserControl
 
@@ -37,6 +40,72 @@ Partial Public Class TaghvimRoozaneh
     Dim RoozEntekhaby As Integer = Nothing
     Sub New()
         InitializeComponent()
+
+        ' The XAML gives grd1 and grd2 one row an hour. The reminder slots take 13 rows an hour
+        ' (EditorKonandehYadavari), so each hour row becomes 13 rows of the same total height and
+        ' the hour labels and lines move to their hour's first row, spanning all 13.
+        For Each grd As Grid In New Grid() {grd1, grd2}
+            Dim ertefa As Double = grd.RowDefinitions(0).Height.Value / RadifHarSaat
+            grd.RowDefinitions.Clear()
+            For i As Integer = 1 To TedadRadifHayRooz
+                grd.RowDefinitions.Add(New RowDefinition With {.Height = New GridLength(ertefa)})
+            Next
+            For Each child As UIElement In grd.Children
+                Grid.SetRow(child, Grid.GetRow(child) * RadifHarSaat)
+                Grid.SetRowSpan(child, RadifHarSaat)
+            Next
+        Next
+
+        ' The commands are rebuilt with their gestures and bound on the control and on both
+        ' buttons, as in TaghvimSalaneh. Ctrl+Tab opens the monthly view, Ctrl+Shift+Tab the
+        ' yearly one, Ctrl+Space today, and Ctrl+PageUp / Ctrl+PageDown the day before / after.
+        Dim IGC As New InputGestureCollection()
+        IGC.Add(New KeyGesture(Key.Space, ModifierKeys.Control))
+        BoroBeEmrooz = New RoutedCommand("BoroBeEmrooz", GetType(MenuItem), IGC)
+        Me.CommandBindings.Add(New CommandBinding(BoroBeEmrooz, AddressOf ExecutedBoroBeEmrooz, AddressOf CanExecuteFarman))
+        btnBaady.CommandBindings.Add(New CommandBinding(BoroBeEmrooz, AddressOf ExecutedBoroBeEmrooz, AddressOf CanExecuteFarman))
+        btnGhably.CommandBindings.Add(New CommandBinding(BoroBeEmrooz, AddressOf ExecutedBoroBeEmrooz, AddressOf CanExecuteFarman))
+        IGC = Nothing
+        Me.mnuBoroBeEmrooz.Command = BoroBeEmrooz
+
+        Dim IGC1 As New InputGestureCollection()
+        IGC1.Add(New KeyGesture(Key.PageUp, ModifierKeys.Control))
+        RoozGhabl = New RoutedCommand("RoozGhabl", GetType(MenuItem), IGC1)
+        Me.CommandBindings.Add(New CommandBinding(RoozGhabl, AddressOf ExecutedRoozGhabl, AddressOf CanExecuteFarman))
+        btnBaady.CommandBindings.Add(New CommandBinding(RoozGhabl, AddressOf ExecutedRoozGhabl, AddressOf CanExecuteFarman))
+        btnGhably.CommandBindings.Add(New CommandBinding(RoozGhabl, AddressOf ExecutedRoozGhabl, AddressOf CanExecuteFarman))
+        IGC1 = Nothing
+        Me.mnuRoozQabl.Command = RoozGhabl
+
+        Dim IGC2 As New InputGestureCollection()
+        IGC2.Add(New KeyGesture(Key.PageDown, ModifierKeys.Control))
+        RoozBaad = New RoutedCommand("RoozBaad", GetType(MenuItem), IGC2)
+        Me.CommandBindings.Add(New CommandBinding(RoozBaad, AddressOf ExecutedRoozBaad, AddressOf CanExecuteFarman))
+        btnBaady.CommandBindings.Add(New CommandBinding(RoozBaad, AddressOf ExecutedRoozBaad, AddressOf CanExecuteFarman))
+        btnGhably.CommandBindings.Add(New CommandBinding(RoozBaad, AddressOf ExecutedRoozBaad, AddressOf CanExecuteFarman))
+        IGC2 = Nothing
+        Me.mnuRoozBaad.Command = RoozBaad
+
+        Dim IGC3 As New InputGestureCollection()
+        IGC3.Add(New KeyGesture(Key.Tab, ModifierKeys.Control))
+        TaghvimMahaneh = New RoutedCommand("TaghvimMahaneh", GetType(MenuItem), IGC3)
+        Me.CommandBindings.Add(New CommandBinding(TaghvimMahaneh, AddressOf ExecutedTaghvimMahaneh, AddressOf CanExecuteFarman))
+        btnBaady.CommandBindings.Add(New CommandBinding(TaghvimMahaneh, AddressOf ExecutedTaghvimMahaneh, AddressOf CanExecuteFarman))
+        btnGhably.CommandBindings.Add(New CommandBinding(TaghvimMahaneh, AddressOf ExecutedTaghvimMahaneh, AddressOf CanExecuteFarman))
+        IGC3 = Nothing
+        Me.mnuTaghvimMahaneh.Command = TaghvimMahaneh
+
+        Dim IGC4 As New InputGestureCollection()
+        IGC4.Add(New KeyGesture(Key.Tab, ModifierKeys.Control Or ModifierKeys.Shift))
+        TaghvimSalaneh = New RoutedCommand("TaghvimSalaneh", GetType(MenuItem), IGC4)
+        Me.CommandBindings.Add(New CommandBinding(TaghvimSalaneh, AddressOf ExecutedTaghvimSalaneh, AddressOf CanExecuteFarman))
+        btnBaady.CommandBindings.Add(New CommandBinding(TaghvimSalaneh, AddressOf ExecutedTaghvimSalaneh, AddressOf CanExecuteFarman))
+        btnGhably.CommandBindings.Add(New CommandBinding(TaghvimSalaneh, AddressOf ExecutedTaghvimSalaneh, AddressOf CanExecuteFarman))
+        IGC4 = Nothing
+        Me.mnuTaghvimSalaneh.Command = TaghvimSalaneh
+
+        ' The gestures are matched only while keyboard focus is inside this control.
+        Me.Focusable = True
     End Sub
     Dim TaghvimMahaneh As New RoutedCommand
     Dim TaghvimSalaneh As New RoutedCommand
@@ -141,6 +210,169 @@ Partial Public Class TaghvimRoozaneh
         Dim mDate = MiladiToShamsi(New Date(SalEntekhaby, MahEntekhaby, RoozEntekhaby, New PersianCalendar))
         AmadehSazi(mDate.AddDays(-1))
         mDate = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Adds the day's events from every selected pack to iTaghvim, after the all-day reminders,
+    ''' finding them as wMinCal does. Each ID is "pack:ID|NoveTaghvim"; AmadehSaziRoozHarSaat12Qesmat
+    ''' picks the colours by the suffix and strips it, leaving the "pack:ID" Tag NamayeshWiki reads.
+    ''' </summary>
+    Private Sub MohasebehRokhdadhayRooz(ByVal mDate As Date)
+        Dim mRokhdadha As XDocument
+        Dim mGhamary As New Ghamary
+        Dim m_mah As Integer = Shamsi.GetMonth(mDate)
+        Dim m_rooz As Integer = Shamsi.GetDayOfMonth(mDate)
+        Dim g_mah As Integer = mGhamary.GetMonth(mDate)
+        Dim g_rooz As Integer = mGhamary.GetDayOfMonth(mDate)
+        mGhamary.Dispose()
+        For Each mRokhdadh As String In My.Settings.RokhdadhyEntekhaby
+            ' The path is relative, so it resolves against the current directory.
+            mRokhdadha = XDocument.Load(".\Rokhdadha\" & mRokhdadh & ".xml")
+            ' NoveTaghvim selects which calendar an item's Mah/Rooz belong to: 0 Shamsi, 1 Hijri,
+            ' 2 Gregorian.
+            Dim mShamsi = From elm In mRokhdadha...<Item>
+                          Where CInt(elm.@Mah) = m_mah AndAlso CInt(elm.@Rooz) = m_rooz AndAlso CInt(elm.@NoveTaghvim) = 0
+            Dim mGhamari = From elm In mRokhdadha...<Item>
+                           Where CInt(elm.@Mah) = g_mah AndAlso CInt(elm.@Rooz) = g_rooz AndAlso CInt(elm.@NoveTaghvim) = 1
+            Dim mMiladi = From elm In mRokhdadha...<Item>
+                          Where CInt(elm.@Mah) = mDate.Month AndAlso CInt(elm.@Rooz) = mDate.Day AndAlso CInt(elm.@NoveTaghvim) = 2
+            For Each mRokhdad In mShamsi
+                iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdadh & ":" & mRokhdad.@ID & "|0", mRokhdad.@Onvan, 0, 0, 0, 0))
+            Next
+            For Each mRokhdad In mGhamari
+                iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdadh & ":" & mRokhdad.@ID & "|1", mRokhdad.@Onvan, 0, 0, 0, 0))
+            Next
+            For Each mRokhdad In mMiladi
+                iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdadh & ":" & mRokhdad.@ID & "|2", mRokhdad.@Onvan, 0, 0, 0, 0))
+            Next
+        Next
+        mRokhdadha = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Scrolls both days to the current hour. myTBScroll keeps that hour's label in grd1; the rows
+    ''' above it give the offset, the same in both ScrollViewers so the two days stay level.
+    ''' </summary>
+    Private Sub TaghvimRoozaneh_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.Loaded
+        myTBScroll = grd1.Children.OfType(Of TextBlock).FirstOrDefault(Function(tb) CStr(tb.Tag) = CStr(Now.Hour))
+        If myTBScroll Is Nothing Then Exit Sub
+        Dim y As Double = grd1.RowDefinitions.Take(Grid.GetRow(myTBScroll)).Sum(Function(rd) rd.ActualHeight)
+        ScrollViewer1.ScrollToVerticalOffset(y)
+        ScrollViewer2.ScrollToVerticalOffset(y)
+    End Sub
+
+    ''' <summary>
+    ''' A click anywhere on the page outside the event popup closes it. Buttons handle their own
+    ''' left clicks, so clicking an event button opens the popup without this closing it.
+    ''' </summary>
+    Private Sub TaghvimRoozaneh_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles Me.MouseDown
+        If Wiki.IsOpen AndAlso Not grdWiki.IsMouseOver Then Wiki.IsOpen = False
+    End Sub
+
+    ''' <summary>
+    ''' Left steps to the next day and Right to the previous one, the way the arrows on btnBaady
+    ''' and btnGhably point. Escape closes the event popup.
+    ''' </summary>
+    Private Sub TaghvimRoozaneh_PreviewKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.PreviewKeyDown
+        Select Case e.Key
+            Case Key.Left
+                BoroBaady() : e.Handled = True
+            Case Key.Right
+                BoroGhably() : e.Handled = True
+            Case Key.Escape
+                Wiki.IsOpen = False
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The buttons have no Command set, so Click runs the command with this control as the
+    ''' parameter, under the same CanExecute rule as the keys and the menu.
+    ''' </summary>
+    Private Sub btnGhably_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles btnGhably.Click
+        RoozGhabl.Execute(Me, Nothing)
+    End Sub
+
+    Private Sub btnBaady_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles btnBaady.Click
+        RoozBaad.Execute(Me, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Every command is enabled only when the routed source is a Control.
+    ''' </summary>
+    Private Sub CanExecuteFarman(ByVal sender As Object, ByVal e As CanExecuteRoutedEventArgs)
+        e.CanExecute = TypeOf e.Source Is Control
+    End Sub
+
+    Private Sub ExecutedBoroBeEmrooz(ByVal sender As Object, ByVal e As ExecutedRoutedEventArgs)
+        AmadehSazi(Now)
+    End Sub
+
+    Private Sub ExecutedRoozGhabl(ByVal sender As Object, ByVal e As ExecutedRoutedEventArgs)
+        BoroGhably()
+    End Sub
+
+    Private Sub ExecutedRoozBaad(ByVal sender As Object, ByVal e As ExecutedRoutedEventArgs)
+        BoroBaady()
+    End Sub
+
+    ''' <summary>
+    ''' The monthly view opens on the Shamsi month of the left day, the yearly view on its year.
+    ''' </summary>
+    Private Sub ExecutedTaghvimMahaneh(ByVal sender As Object, ByVal e As ExecutedRoutedEventArgs)
+        RaiseEvent BoroBeTaghvimMahaneh(SalEntekhaby, MahEntekhaby)
+    End Sub
+
+    Private Sub ExecutedTaghvimSalaneh(ByVal sender As Object, ByVal e As ExecutedRoutedEventArgs)
+        RaiseEvent BoroBeTaghvimSalaneh(SalEntekhaby)
+    End Sub
+
+    ''' <summary>
+    ''' A left click on an hour label asks for a new reminder at that hour (Tag), on the left day
+    ''' for grd1's labels and on the day after it for grd2's. A right click is left to the menu.
+    ''' </summary>
+    Private Sub TextBlockSaat_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
+        If e.ChangedButton <> MouseButton.Left Then Exit Sub
+        Dim mDate As Date = DateConvertor.ShamsiToMiladi(SalEntekhaby, MahEntekhaby, RoozEntekhaby)
+        If CType(sender, TextBlock).Parent Is grd2 Then mDate = mDate.AddDays(1)
+        RaiseEvent RoozClickShod(mDate.AddHours(CInt(CType(sender, TextBlock).Tag)))
+    End Sub
+
+    ''' <summary>
+    ''' A reminder button's Tag is the reminder's Guid, as text.
+    ''' </summary>
+    Private Sub btnYadavri_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        RaiseEvent YadavariClickShod(New Guid(CStr(sender.Tag)))
+    End Sub
+
+    Private Sub btnRokhdad_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        NamayeshWiki(CStr(sender.Tag), Wiki, imgWiki, fdrWiki, txtbBishtar)
+    End Sub
+
+    Private Sub txtbBastan_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles txtbBastan.MouseDown
+        Wiki.IsOpen = False
+    End Sub
+
+    Private Sub txtbBastan_MouseEnter(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtbBastan.MouseEnter
+        txtbBastan.TextDecorations = TextDecorations.Underline
+    End Sub
+
+    Private Sub txtbBastan_MouseLeave(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtbBastan.MouseLeave
+        txtbBastan.TextDecorations = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' NamayeshWiki puts the event's Link into the Tag and hides this text when there is none.
+    ''' </summary>
+    Private Sub txtbBishtar_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles txtbBishtar.MouseDown
+        Process.Start(CStr(txtbBishtar.Tag))
+    End Sub
+
+    Private Sub txtbBishtar_MouseEnter(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtbBishtar.MouseEnter
+        txtbBishtar.TextDecorations = TextDecorations.Underline
+    End Sub
+
+    Private Sub txtbBishtar_MouseLeave(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtbBishtar.MouseLeave
+        txtbBishtar.TextDecorations = Nothing
     End Sub
 
 End Class
