@@ -9,6 +9,52 @@ Partial Public Class TaghvimMahaneh
 
     Public Sub New()
         InitializeComponent()
+
+        ' Each command carries its keyboard gesture and is bound on the control and on both month
+        ' buttons, as the year view does; the context menu items run the same commands.
+        Dim IGC As New InputGestureCollection()
+        IGC.Add(New KeyGesture(Key.Space, ModifierKeys.Control))
+        BoroBeEmrooz = New RoutedCommand("BoroBeEmrooz", GetType(MenuItem), IGC)
+        Me.CommandBindings.Add(New CommandBinding(BoroBeEmrooz, AddressOf ExecutedBoroBeEmrooz, AddressOf CanExecuteFarman))
+        btnMahBady.CommandBindings.Add(New CommandBinding(BoroBeEmrooz, AddressOf ExecutedBoroBeEmrooz, AddressOf CanExecuteFarman))
+        btnMahGhably.CommandBindings.Add(New CommandBinding(BoroBeEmrooz, AddressOf ExecutedBoroBeEmrooz, AddressOf CanExecuteFarman))
+        Me.mnuBoroBeEmrooz.Command = BoroBeEmrooz
+
+        Dim IGC1 As New InputGestureCollection()
+        IGC1.Add(New KeyGesture(Key.PageUp, ModifierKeys.Control))
+        MahGhabl = New RoutedCommand("MahGhabl", GetType(MenuItem), IGC1)
+        Me.CommandBindings.Add(New CommandBinding(MahGhabl, AddressOf ExecutedMahGhabl, AddressOf CanExecuteFarman))
+        btnMahBady.CommandBindings.Add(New CommandBinding(MahGhabl, AddressOf ExecutedMahGhabl, AddressOf CanExecuteFarman))
+        btnMahGhably.CommandBindings.Add(New CommandBinding(MahGhabl, AddressOf ExecutedMahGhabl, AddressOf CanExecuteFarman))
+        Me.mnuMahGhabl.Command = MahGhabl
+
+        Dim IGC2 As New InputGestureCollection()
+        IGC2.Add(New KeyGesture(Key.PageDown, ModifierKeys.Control))
+        MahBaad = New RoutedCommand("MahBaad", GetType(MenuItem), IGC2)
+        Me.CommandBindings.Add(New CommandBinding(MahBaad, AddressOf ExecutedMahBaad, AddressOf CanExecuteFarman))
+        btnMahBady.CommandBindings.Add(New CommandBinding(MahBaad, AddressOf ExecutedMahBaad, AddressOf CanExecuteFarman))
+        btnMahGhably.CommandBindings.Add(New CommandBinding(MahBaad, AddressOf ExecutedMahBaad, AddressOf CanExecuteFarman))
+        Me.mnuMahBaad.Command = MahBaad
+
+        ' Ctrl+Shift+Tab opens the daily view and Ctrl+Tab the yearly view.
+        Dim IGC3 As New InputGestureCollection()
+        IGC3.Add(New KeyGesture(Key.Tab, ModifierKeys.Control Or ModifierKeys.Shift))
+        TaghvimRoozaneh = New RoutedCommand("TaghvimRoozaneh", GetType(MenuItem), IGC3)
+        Me.CommandBindings.Add(New CommandBinding(TaghvimRoozaneh, AddressOf ExecutedTaghvimRoozaneh, AddressOf CanExecuteFarman))
+        btnMahBady.CommandBindings.Add(New CommandBinding(TaghvimRoozaneh, AddressOf ExecutedTaghvimRoozaneh, AddressOf CanExecuteFarman))
+        btnMahGhably.CommandBindings.Add(New CommandBinding(TaghvimRoozaneh, AddressOf ExecutedTaghvimRoozaneh, AddressOf CanExecuteFarman))
+        Me.mnuTaghvimRoozaneh.Command = TaghvimRoozaneh
+
+        Dim IGC4 As New InputGestureCollection()
+        IGC4.Add(New KeyGesture(Key.Tab, ModifierKeys.Control))
+        TaghvimSalaneh = New RoutedCommand("TaghvimSalaneh", GetType(MenuItem), IGC4)
+        Me.CommandBindings.Add(New CommandBinding(TaghvimSalaneh, AddressOf ExecutedTaghvimSalaneh, AddressOf CanExecuteFarman))
+        btnMahBady.CommandBindings.Add(New CommandBinding(TaghvimSalaneh, AddressOf ExecutedTaghvimSalaneh, AddressOf CanExecuteFarman))
+        btnMahGhably.CommandBindings.Add(New CommandBinding(TaghvimSalaneh, AddressOf ExecutedTaghvimSalaneh, AddressOf CanExecuteFarman))
+        Me.mnuTaghvimSalaneh.Command = TaghvimSalaneh
+
+        ' The gestures are matched only while keyboard focus is inside this control.
+        Me.Focusable = True
     End Sub
 
     Private _RangZaminehGheyrJary As Color = My.Settings.RangZaminehGheyrJary

@@ -17,6 +17,19 @@ Partial Public Class TaghvimMahaneh
 #Region "Yadavari Click"
     Public Delegate Sub YadavariClickShodEventHandler(ID As Guid)
 #End Region
+#Region "Tekrar Yadavari"
+    ''' <summary>
+    ''' A reminder's Tekrar values, in the order SabtBarnamehKari writes them (the items of its
+    ''' cmbTekrar): none, daily, weekly, monthly, yearly.
+    ''' </summary>
+    Public Enum TekrarYadavariEnum As Byte
+        BedoonTekrar = 0
+        NamehKhas = 1
+        HarHaftehYekBar = 2
+        Harmah = 3
+        HarSal = 4
+    End Enum
+#End Region
 End Class
 Public Class MoghayesehZaman
     Implements IComparer(Of DateTime)

@@ -11,8 +11,6 @@ Imports <xmlns="http://tempuri.org/Yadavariha.xsd">
 Partial Public Class TaghvimMahaneh
     Inherits UserControl
 
-    Friend WithEvents grdRoozha As Grid
-
 
     ''' <summary>
     ''' Places a button for each saved reminder on the 42-day grid that starts at KPaeayn. Each day
@@ -42,12 +40,13 @@ Partial Public Class TaghvimMahaneh
 
         ' This query is deferred, so it runs again each time it is enumerated: once inside
         ' SakhtBtnBedoonTekrarEdamehDar and once in the loop below. Sorting by start date means
-        ' earlier reminders take a day's two visible slots first.
+        ' earlier reminders take a day's two visible slots first. One-off and daily reminders that
+        ' start on the grid pass, and daily ones that started before it and still run.
         Dim qTekrarSefr = From r In ksddmk.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
             Order By CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) _
-        Where CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Byte) = 0 _
-        AndAlso ((CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli _
-                     AndAlso CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) <= tarikhPayan2) _
+        Where CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Byte) <= 1 _
+        AndAlso CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) <= tarikhPayan2 _
+                     AndAlso (CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli _
                  OrElse (CType(CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value,  _
                    Byte), TekrarYadavariEnum) = TekrarYadavariEnum.NamehKhas _
              AndAlso CType(r.Element(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli))
@@ -440,4 +439,105 @@ Partial Public Class TaghvimMahaneh
 
     End Sub
 
+    ''' <summary>
+    ''' All-day daily reminders that began on or before the first grid day (KPaeayn) and still run
+    ''' then take their rows first, from cell 0 through their end day (cell 41 at most), as MinCal's
+    ''' MohasebehYadavariTamamRoozHarRoozEdamehDar marks them. They are then removed from the loaded
+    ''' copy of the file (never saved), so the later passes over it do not place them again.
+    ''' </summary>
+    Private Sub SakhtBtnTamamRoozHarRoozEdamehDar(ByVal xmlYadavariha As XDocument, ByVal KPaeayn As DateTime)
+        Dim styleYadavari = CType(Me.FindResource("btnRokhdadYadavariMahaneh"), Style)
+        Dim YadavariAsli = From r In xmlYadavariha...<Item> _
+                           Order By CDate(r.<TarikhShoro>.Value) _
+                           Where CDate(r.<TarikhShoro>.Value) <= KPaeayn AndAlso CDate(r.<TarikhPayan>.Value) >= KPaeayn _
+                           AndAlso CByte(r.<Tekrar>.Value) = TekrarYadavariEnum.NamehKhas AndAlso CBool(r.<TamamRooz>.Value)
+        For Each Yadavari In YadavariAsli
+            Dim CellPayan As Integer = Math.Min(41, (CDate(Yadavari.<TarikhPayan>.Value).Date - KPaeayn.Date).Days)
+            For idCell As Integer = 0 To CellPayan
+                SakhtBtnYadavari(Yadavari, idCell, styleYadavari)
+            Next
+        Next
+        YadavariAsli.Remove()
+    End Sub
+
+    ''' <summary>
+    ''' One-off reminders of qYadavariha (which holds only those starting on the grid) whose end
+    ''' falls on a later day get a button on every day from the start through the end day, cell 41
+    ''' at most. Like the pass above, they are then removed from the loaded copy, so the one-off
+    ''' case of the caller's loop, which places a reminder on its start day only, skips them.
+    ''' </summary>
+    Private Sub SakhtBtnBedoonTekrarEdamehDar(ByVal qYadavariha As IEnumerable(Of XElement), ByVal Anasor As System.Collections.Specialized.StringCollection, ByVal styleYadavari As Style)
+        Dim ChandRoozeh = From r In qYadavariha _
+                          Where CByte(r.<Tekrar>.Value) = TekrarYadavariEnum.BedoonTekrar _
+                          AndAlso CDate(r.<TarikhPayan>.Value).Date > CDate(r.<TarikhShoro>.Value).Date
+        For Each Yadavari In ChandRoozeh
+            Dim Shoro As DateTime = CDate(Yadavari.<TarikhShoro>.Value)
+            Dim CellShoro As Integer = Anasor.IndexOf("#" & Shoro.Month & "/" & Shoro.Day & "/" & Shoro.Year & "#")
+            Dim CellPayan As Integer = Math.Min(41, CellShoro + (CDate(Yadavari.<TarikhPayan>.Value).Date - Shoro.Date).Days)
+            For idCell As Integer = CellShoro To CellPayan
+                SakhtBtnYadavari(Yadavari, idCell, styleYadavari)
+            Next
+        Next
+        ChandRoozeh.Remove()
+    End Sub
+
+    ''' <summary>
+    ''' Puts one reminder button in the next free row of cell idCell and counts it, as each case of
+    ''' MohasebehYadavariHayMah does; a cell that already shows two only counts it.
+    ''' </summary>
+    Private Sub SakhtBtnYadavari(ByVal Yadavari As XElement, ByVal idCell As Integer, ByVal styleYadavari As Style)
+        Dim T, h As Byte
+        If iTaghvim(idCell).TedadBishtar < 2 Then
+            If iTaghvim(idCell).TedadBishtar + 1 = 1 Then iTaghvim(idCell).RadifAvalPor = True
+            If iTaghvim(idCell).TedadBishtar + 1 = 2 Then iTaghvim(idCell).RadifDovomPor = True
+            BargardandanCelYadavari(idCell, iTaghvim(idCell).TedadBishtar + 1, T, h)
+
+            Dim btnYadavariha As New Button
+            btnYadavariha.Style = styleYadavari
+            AddHandler btnYadavariha.Click, AddressOf btnYadavri_Click
+            btnYadavariha.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehYadavari)
+            btnYadavariha.Foreground = New SolidColorBrush(My.Settings.RangNevshtehYadavari)
+            If CDbl(Yadavari.<Vazeyat>.Value) = 1 Then
+                btnYadavariha.OpacityMask = New SolidColorBrush(My.Settings.RangBusyYadavari)
+            End If
+            btnYadavariha.Tag = Yadavari.<ID>.Value
+            btnYadavariha.Content = SubVaFunctionEshterakyBaynTaghvimHa.BargardandanNevshtehYadavariha(Yadavari, False)
+            ' The first column gets the same -1.5 left margin as in the passes above.
+            If h = 0 Then
+                btnYadavariha.Margin = New Thickness(-1.5, 0, 0, 0)
+            End If
+            Grid.SetColumn(btnYadavariha, h)
+            Grid.SetRow(btnYadavariha, T)
+            Grid.SetColumnSpan(btnYadavariha, 1)
+            grdRoozha.Children.Add(btnYadavariha)
+        End If
+        iTaghvim(idCell).TedadBishtar += 1
+    End Sub
+
+    ''' <summary>
+    ''' Every reminder button shares this handler; its Tag holds the reminder's ID, a Guid, which
+    ''' MainWindow opens in the reminder form.
+    ''' </summary>
+    Private Sub btnYadavri_Click(sender As Object, e As RoutedEventArgs)
+        RaiseEvent YadavariClickShod(New Guid(CStr(CType(sender, Button).Tag)))
+    End Sub
+
 End Class
+
+''' <summary>
+''' The month grid's arithmetic, kept apart from the control so it needs no WPF.
+''' </summary>
+Friend Module MohasebehCelTaghvimMahaneh
+
+    ''' <summary>
+    ''' Gives the grdRoozha row and column of reminder/event slot Radif (1 or 2) of day cell idCell
+    ''' (0 to 41). Cells run in rows of seven, so the column is idCell Mod 7 and the week idCell \ 7.
+    ''' Each week takes three grid rows: the day-number strip, then slot 1, then slot 2. Example:
+    ''' cell 9, slot 2 gives row 5, column 2.
+    ''' </summary>
+    Friend Sub BargardandanCelYadavari(ByVal idCell As Integer, ByVal Radif As Integer, ByRef Satr As Byte, ByRef Sotoon As Byte)
+        Satr = CByte((idCell \ 7) * 3 + Radif)
+        Sotoon = CByte(idCell Mod 7)
+    End Sub
+
+End Module

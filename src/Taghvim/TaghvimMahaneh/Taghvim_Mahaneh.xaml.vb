@@ -17,8 +17,9 @@ Partial Public Class TaghvimMahaneh
 
     ''' <summary>
     ''' Buttons are added on top of the current cell state in iTaghvim, and that state is not reset
-    ''' here. Counters and slot flags must be cleared before a repeat call. s is matched against
-    ''' ShSal and m against DorehSal.
+    ''' here. Counters and slot flags must be cleared before a repeat call. Each pack item recurs
+    ''' every year on its Mah and Rooz in the calendar its NoveTaghvim names (0 Shamsi, 1 Hijri,
+    ''' 2 Gregorian), so s and m are not needed to match it.
     ''' </summary>
     Private Sub MohasebehRokhdadhayMah(ByVal s As Integer, ByVal m As Integer)
         Dim rdf, col As Byte
@@ -52,15 +53,15 @@ Partial Public Class TaghvimMahaneh
                 ' Only Item elements in this XML namespace match. The queries are deferred, so
                 ' Count and the loop below each scan the document again.
                 roozP = From code In rd.Descendants("{http://tempuri.org/Rokhdadha.xsd}Item") _
-                   Where code.@ShSal = s And code.@ShMah = sh And code.@ShRoz = sr
+                   Where code.@Mah = sh And code.@Rooz = sr And code.@NoveTaghvim = 0
 
 
                 roozD = From code In rd.Descendants("{http://tempuri.org/Rokhdadha.xsd}Item") _
-                    Where code.@DorehSal = m And code.@DorehMah = mh And code.@DorehRoz = mr
+                    Where code.@Mah = mh And code.@Rooz = mr And code.@NoveTaghvim = 1
 
 
                 roozM = From code In rd.Descendants("{http://tempuri.org/Rokhdadha.xsd}Item") _
-                   Where code.@MiSal = tarikhsh.Year And code.@MiMah = tarikhsh.Month And code.@MiRoz = tarikhsh.Day
+                   Where code.@Mah = tarikhsh.Month And code.@Rooz = tarikhsh.Day And code.@NoveTaghvim = 2
 
 
                 If roozP.Count > 0 Then
@@ -209,6 +210,46 @@ Partial Public Class TaghvimMahaneh
         rdf = Nothing : col = Nothing
         GC.Collect()
 
+    End Sub
+
+#End Region
+
+#Region "Wiki"
+
+    ''' <summary>
+    ''' Every event button shares this handler; its Tag ("pack:ID") names the pack item whose
+    ''' picture and text NamayeshWiki shows in the popup.
+    ''' </summary>
+    Private Sub btnRokhdad_Click(sender As Object, e As RoutedEventArgs)
+        NamayeshWiki(CStr(sender.Tag), Wiki, imgWiki, fdrWiki, txtbBishtar)
+    End Sub
+
+    Private Sub txtbBastan_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles txtbBastan.MouseDown
+        Wiki.IsOpen = False
+    End Sub
+
+    ''' <summary>
+    ''' NamayeshWiki puts the item's further-reading link in Tag (and hides this text when there
+    ''' is none).
+    ''' </summary>
+    Private Sub txtbBishtar_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles txtbBishtar.MouseDown
+        Process.Start(CStr(txtbBishtar.Tag))
+    End Sub
+
+    Private Sub txtbBastan_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles txtbBastan.MouseEnter
+        txtbBastan.TextDecorations = TextDecorations.Underline
+    End Sub
+
+    Private Sub txtbBastan_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles txtbBastan.MouseLeave
+        txtbBastan.TextDecorations = Nothing
+    End Sub
+
+    Private Sub txtbBishtar_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles txtbBishtar.MouseEnter
+        txtbBishtar.TextDecorations = TextDecorations.Underline
+    End Sub
+
+    Private Sub txtbBishtar_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles txtbBishtar.MouseLeave
+        txtbBishtar.TextDecorations = Nothing
     End Sub
 
 #End Region
