@@ -144,6 +144,8 @@ Partial Public Class Payam
         ZamanYadavari = ZamanYadavari.AddMinutes(My.Settings.DaghighehMoallagh)
         BeRoozResanyFehrestEntezar(Item.IDYadavari, ZamanYadavari)
         FehrestPaymHa.Remove(Item)
+        ' The ID leaves the queue too, so the snoozed reminder can be queued again when it is due.
+        FehrestIDPayamHa.Remove(Item.IDYadavari)
         If FehrestPaymHa.Count > 0 Then
             ' After Remove the following items shift down one slot, so stepping back one lets
             ' BoroBaady's increment show the item that moved into the removed slot. For example, 3
@@ -166,6 +168,8 @@ Partial Public Class Payam
         If IsNothing(Item.SMS) = False Then HazfPayamAzSMS(Item.SMS)
         If IsNothing(Item.GooCal) = False Then HazfYadavariAzGooCal(Item.GooCal)
         FehrestPaymHa.Remove(Item)
+        ' The deleted reminder is no longer in Yadavariha.xml, so its ID must not be looked up again.
+        FehrestIDPayamHa.Remove(Item.IDYadavari)
         ' Only when the mini calendar is pinned; only the first open window whose name contains
         ' wMinCal is refreshed.
         If My.Settings.PinMinCal Then

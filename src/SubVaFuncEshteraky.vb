@@ -466,7 +466,7 @@ FixerAgheyrYab:
         ' match down.
         For i As Integer = EndCount To 0 Step -1
             ' Records never synced are dropped outright. The others are kept and marked for sync.
-            If XElm(i).@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.PakNashodeh Then
+            If XElm(i).@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.HamahangSaziNashodeh Then
                 XElm(i).Remove()
             Else
                 ' A sync is requested only when the message is still due in the future.
@@ -474,7 +474,7 @@ FixerAgheyrYab:
                     My.Settings.NiazBeHamgamSazi = True
                     My.Settings.Save()
                 End If
-                XElm(i).@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.HamahangSaziNashodeh
+                XElm(i).@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.PakNashodeh
             End If
         Next
 
@@ -491,10 +491,10 @@ FixerAgheyrYab:
         ' Removing from the query result shifts later positions, so the loop runs from the last
         ' match down.
         For i As Integer = EndCount To 0 Step -1
-            If XElm(i).@Vazeyat = TavabeSMS.VazeyatDarGoogle.PakNashodeh Then
+            If XElm(i).@Vazeyat = TavabeSMS.VazeyatDarGoogle.HamahangSaziNashodeh Then
                 XElm(i).Remove()
             Else
-                XElm(i).@Vazeyat = TavabeSMS.VazeyatDarGoogle.HamahangSaziNashodeh
+                XElm(i).@Vazeyat = TavabeSMS.VazeyatDarGoogle.PakNashodeh
                 ' Unlike SMS removal, a sync is requested for every marked record, whatever its
                 ' date.
                 My.Settings.NiazBeHamgamSaziGoogleCalendar = True

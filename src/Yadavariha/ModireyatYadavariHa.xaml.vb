@@ -238,7 +238,7 @@ Public Class ModireyatYadavariHa
         ' below.
         If IDGorooh = Nothing Then Return Nothing
         Dim StrAkharinVazeyat As String = Nothing
-        Dim ItemsSMS = From Item In xDocSMS.Descendants(XName.Get("Item", "http://tempuri.org/SMS.xsd")) Where Item.@IDGorooh = IDGorooh
+        Dim ItemsSMS = From Item In xDocSMS.Descendants(XName.Get("Item", "http://tempuri.org/SMS.xsd")) Where Item.@IDDasteh = IDGorooh
         If ItemsSMS.Count = 0 Then Return Nothing
         If ItemsSMS.Count = 1 Then
             ' With a single match, the status of that SMS is shown. With several, the user is
