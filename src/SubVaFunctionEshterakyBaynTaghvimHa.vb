@@ -1,6 +1,10 @@
 Imports System.Xml.Linq
 Imports System.Globalization
 Imports <xmlns:Yadavariha="http://tempuri.org/Yadavariha.xsd">
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Documents
 
 Module SubVaFunctionEshterakyBaynTaghvimHa
 
@@ -160,6 +164,36 @@ Module SubVaFunctionEshterakyBaynTaghvimHa
         Erase s
         Return meta
     End Function
+
+    ''' <summary>
+    ''' Shows the event a calendar button's Tag names ("pack:ID") in the calendar's Wiki popup: its
+    ''' picture, its title and text, and its Link in txtbBishtar.Tag (txtbBishtar is hidden when
+    ''' the Item has no Link). An ID the pack does not hold opens nothing.
+    ''' </summary>
+    Public Sub NamayeshWiki(ByVal tag As String, ByVal wiki As Popup, ByVal imgWiki As Image, ByVal fdrWiki As FlowDocumentReader, ByVal txtbBishtar As TextBlock)
+        Dim mItem As XElement = Rokhdad.YaftanItem(tag)
+        If mItem Is Nothing Then Exit Sub
+
+        imgWiki.Source = NamayeshRokhdad.KhandanAks(mItem.@Aks)
+        ' The popup's own FlowDocument keeps its font; only its paragraphs are replaced.
+        If fdrWiki.Document Is Nothing Then fdrWiki.Document = New FlowDocument
+        fdrWiki.Document.Blocks.Clear()
+        fdrWiki.Document.Blocks.Add(New Paragraph(New Bold(New Run(mItem.@Onvan))))
+        fdrWiki.Document.Blocks.Add(New Paragraph(New Run(mItem.@Matn)))
+
+        txtbBishtar.Tag = mItem.@Link
+        If String.IsNullOrEmpty(mItem.@Link) Then
+            txtbBishtar.Visibility = Visibility.Collapsed
+        Else
+            txtbBishtar.Visibility = Visibility.Visible
+        End If
+
+        ' Opens beside the clicked event button rather than at the popup's place in the layout;
+        ' closing first moves an already open popup to the newly clicked button.
+        wiki.IsOpen = False
+        wiki.Placement = PlacementMode.MousePoint
+        wiki.IsOpen = True
+    End Sub
 
 End Module
 ''' <summary>
