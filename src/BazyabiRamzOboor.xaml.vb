@@ -13,6 +13,10 @@ Partial Public Class BazyabiRamzOboor
         MyBase.DragMove()
     End Sub
 
+    Private Sub btnKhorooj_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnKhorooj.Click
+        Me.Close()
+    End Sub
+
     Private Sub btnBazyabiRamzOboor_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnBazyabiRamzOboor.Click
 
         ' In VB an empty string equals Nothing, so a blank box also stops here.

@@ -141,4 +141,8 @@ Partial Public Class ErsalBazkhord
         Me.DragMove()
     End Sub
 
+    Private Sub btnKhorooj_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnKhorooj.Click
+        Me.Close()
+    End Sub
+
 End Class

@@ -55,4 +55,8 @@ Partial Public Class EtelaatHesab
         System.Windows.Forms.Application.DoEvents()
         GerftanEtelaat()
     End Sub
+
+    Private Sub btnKhorooj_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnKhorooj.Click
+        Me.Close()
+    End Sub
 End Class

@@ -66,7 +66,7 @@ Partial Public Class PayamResan
                         <!-- Data rows -->
                         <%= From elm In q.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")).OrderByDescending(Function(m) CStr(m.@TarikhErsal)) _
                             Select _
-                            <TableRow Background=<%= EntekhabRang() %>>
+                            <TableRow xmlns="http://schemas.microsoft.com/winfx/2006/xaml/presentation" Background=<%= EntekhabRang() %>>
                                 <TableCell TextAlignment="Center" BorderThickness="1" BorderBrush="Gainsboro">
                                     <Paragraph Margin="1"><%= elm.@Matn %></Paragraph>
                                 </TableCell>
@@ -143,7 +143,7 @@ Partial Public Class PayamResan
     End Function
 
     Private Sub txtMatnSMS_GotFocus(sender As Object, e As Windows.RoutedEventArgs) Handles txtMatnSMS.GotFocus
-        If txtMatnSMS.Text = "متن پیام را وارد کنید ." Then
+        If txtMatnSMS.Text = "متن پیامک را وارد کنید ." Then
             txtMatnSMS.Text = Nothing
 
         End If
@@ -178,7 +178,7 @@ Partial Public Class PayamResan
 
     Private Sub btnErsal_Click(sender As Object, e As Windows.RoutedEventArgs) Handles btnErsal.Click
         If Shomareh.ShomarehHayMobile.Count > 0 Then
-            If Not txtMatnSMS.Text = Nothing Then
+            If Not txtMatnSMS.Text = Nothing AndAlso Not txtMatnSMS.Text = "متن پیامک را وارد کنید ." Then
 
                 Dim k As XDocument = XDocument.Load(FileManKojast + "\Abzar\PayamResan\PayamResan.xml")
                 ' New items take the root's namespace so that the Item queries elsewhere, which
