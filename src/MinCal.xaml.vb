@@ -544,11 +544,21 @@ Public Property NamayeshRoozHayTatyl As Boolean
         Select Case e.Key
             ' Under RightToLeft flow, column 0 is on the right, so Right steps to the lower index.
             Case Key.Right
-                CType(grdRoozha.Children(IDPlane - 1S), RadioButton).Focus()
-                e.Handled = True
+                ' The first cell has no cell before it: the previous month opens at the day before.
+                If IDPlane = 0 Then
+                    e.Handled = True : Call BoroBeMahGhably(TaghvimShamsi.Shamsi.GetDayOfMonth(DateConvertor.MiladiToShamsi(DateAdd(DateInterval.Day, -1, rb.Tag))))
+                Else
+                    CType(grdRoozha.Children(IDPlane - 1S), RadioButton).Focus()
+                    e.Handled = True
+                End If
             Case Key.Left
-                CType(grdRoozha.Children(IDPlane + 1S), RadioButton).Focus()
-                e.Handled = True
+                ' Likewise the last cell opens the next month at the day after.
+                If IDPlane = 41 Then
+                    e.Handled = True : Call BoroBeMahBaady(TaghvimShamsi.Shamsi.GetDayOfMonth(DateConvertor.MiladiToShamsi(DateAdd(DateInterval.Day, 1, rb.Tag))))
+                Else
+                    CType(grdRoozha.Children(IDPlane + 1S), RadioButton).Focus()
+                    e.Handled = True
+                End If
             Case Key.Up
                 ' In the top row, Up opens the previous month at the day of month that falls seven
                 ' days earlier. Down from the bottom row does the same with the next month and
@@ -1067,11 +1077,20 @@ Public Property NamayeshRoozHayTatyl As Boolean
         Dim IDPlane As Byte = Mid(rb.Name, 4S)
         Select Case e.Key
             Case Key.Right
-                CType(grdSalHa.Children(IDPlane - 1S), RadioButton).Focus()
-                e.Handled = True
+                ' The first and last cells step to the year beyond them on the page before or after.
+                If IDPlane = 0 Then
+                    e.Handled = True : Call BoroBeSalhaQabl(rb.Content - 1)
+                Else
+                    CType(grdSalHa.Children(IDPlane - 1S), RadioButton).Focus()
+                    e.Handled = True
+                End If
             Case Key.Left
-                CType(grdSalHa.Children(IDPlane + 1S), RadioButton).Focus()
-                e.Handled = True
+                If IDPlane = 11 Then
+                    e.Handled = True : Call BoroBeSalhaBaad(rb.Content + 1)
+                Else
+                    CType(grdSalHa.Children(IDPlane + 1S), RadioButton).Focus()
+                    e.Handled = True
+                End If
             Case Key.Up
                 If rb.Name = "sal0" Then
                     ' The top row moves to the year four earlier. From 1401 this gives 1397, and
@@ -1103,9 +1122,9 @@ Public Property NamayeshRoozHayTatyl As Boolean
 
             Case Key.PageUp
                 ' PageUp shows the page ten years earlier and PageDown the page ten years later.
-                e.Handled = True : Call BoroBeSalhaBaad(rb.Content - 10)
+                e.Handled = True : Call BoroBeSalhaQabl(rb.Content - 10)
             Case Key.PageDown
-                e.Handled = True : Call BoroBeSalhaQabl(rb.Content + 10)
+                e.Handled = True : Call BoroBeSalhaBaad(rb.Content + 10)
             Case Key.Space
                 e.Handled = True : Call AmadehSaziSalHa()
             Case Key.Enter

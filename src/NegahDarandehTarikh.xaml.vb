@@ -39,6 +39,20 @@ Public Class NegahDarandehTarikh
         End Set
     End Property
 
+    Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' The calendar sits in the drop-down item's template, so the template is applied here to
+        ' reach it and join its handlers once.
+        Dim boro As ComboBoxItem = ComboBox1.Items(0)
+        boro.ApplyTemplate()
+        Dim nb As MinCal = boro.Template.FindName("minCalNegah", boro)
+        AddHandler nb.Loaded, AddressOf minCalNegah_Loaded
+        AddHandler nb.TarikhTaghirKard, AddressOf minCalNegah_TarikhTaghirKard
+        AddHandler nb.RoozClickShod, AddressOf minCalNegah_RoozClickShod
+    End Sub
+
     ''' <summary>
     ''' Copies the settings and the picked date into the calendar each time it loads, and opens it
     ''' on its day page with the today menu shown.
