@@ -571,7 +571,8 @@ Partial Public Class Owghat
             lstShahrEntekhaby.SelectedIndex = -1
 
             Dim wndModiryatShahrHa As New ModiryatShahrHa
-            wndModiryatShahrHa.Owner = Me.Parent
+            ' The page sits in the tools page's Frame, so the window holding it owns the dialog.
+            wndModiryatShahrHa.Owner = Window.GetWindow(Me)
 
             ' The list is reloaded only when the dialog returns True. A reload clears the
             ' selection, so the user must pick a city again.
