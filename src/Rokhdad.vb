@@ -35,6 +35,7 @@ Public Class Rokhdad
                                             Where CInt(e.@NoveTaghvim) = n AndAlso CInt(e.@Mah) = mah(n) AndAlso CInt(e.@Rooz) = rooz(n)
                     Dim mItem As New ItemRokhdad(elm.@ID, elm.@Onvan, elm.@Aks)
                     mItem.NamFileXMLRokhdad = NamLatin
+                    mItem.NoveTaghvim = n
                     natijeh.Add(mItem)
                 Next
             Next
@@ -58,6 +59,8 @@ Public Class ItemRokhdad
     Public Property ID As String
     Public Property Onvan As String
     Public Property Aks As String = Nothing
+    ''' <summary>The calendar its Mah and Rooz are read in: 0 Shamsi, 1 Hijri, 2 Gregorian.</summary>
+    Public Property NoveTaghvim As Integer
 
     ''' <summary>
     ''' Leaves Aks as Nothing; neither constructor sets NamFileXMLRokhdad, so it stays Nothing until

@@ -4,7 +4,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media
-Imports <xmlns="http://tempuri.org/Rokhdadha.xsd">
 Partial Public Class TaghvimRoozaneh
     Inherits System.Windows.Controls.UserControl
 
@@ -214,39 +213,13 @@ Partial Public Class TaghvimRoozaneh
 
     ''' <summary>
     ''' Adds the day's events from every selected pack to iTaghvim, after the all-day reminders,
-    ''' finding them as wMinCal does. Each ID is "pack:ID|NoveTaghvim"; AmadehSaziRoozHarSaat12Qesmat
+    ''' finding them with Rokhdad.RokhdadhayRooz. Each ID is "pack:ID|NoveTaghvim"; AmadehSaziRoozHarSaat12Qesmat
     ''' picks the colours by the suffix and strips it, leaving the "pack:ID" Tag NamayeshWiki reads.
     ''' </summary>
     Private Sub MohasebehRokhdadhayRooz(ByVal mDate As Date)
-        Dim mRokhdadha As XDocument
-        Dim mGhamary As New Ghamary
-        Dim m_mah As Integer = Shamsi.GetMonth(mDate)
-        Dim m_rooz As Integer = Shamsi.GetDayOfMonth(mDate)
-        Dim g_mah As Integer = mGhamary.GetMonth(mDate)
-        Dim g_rooz As Integer = mGhamary.GetDayOfMonth(mDate)
-        mGhamary.Dispose()
-        For Each mRokhdadh As String In My.Settings.RokhdadhyEntekhaby
-            ' The path is relative, so it resolves against the current directory.
-            mRokhdadha = XDocument.Load(".\Rokhdadha\" & mRokhdadh & ".xml")
-            ' NoveTaghvim selects which calendar an item's Mah/Rooz belong to: 0 Shamsi, 1 Hijri,
-            ' 2 Gregorian.
-            Dim mShamsi = From elm In mRokhdadha...<Item>
-                          Where CInt(elm.@Mah) = m_mah AndAlso CInt(elm.@Rooz) = m_rooz AndAlso CInt(elm.@NoveTaghvim) = 0
-            Dim mGhamari = From elm In mRokhdadha...<Item>
-                           Where CInt(elm.@Mah) = g_mah AndAlso CInt(elm.@Rooz) = g_rooz AndAlso CInt(elm.@NoveTaghvim) = 1
-            Dim mMiladi = From elm In mRokhdadha...<Item>
-                          Where CInt(elm.@Mah) = mDate.Month AndAlso CInt(elm.@Rooz) = mDate.Day AndAlso CInt(elm.@NoveTaghvim) = 2
-            For Each mRokhdad In mShamsi
-                iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdadh & ":" & mRokhdad.@ID & "|0", mRokhdad.@Onvan, 0, 0, 0, 0))
-            Next
-            For Each mRokhdad In mGhamari
-                iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdadh & ":" & mRokhdad.@ID & "|1", mRokhdad.@Onvan, 0, 0, 0, 0))
-            Next
-            For Each mRokhdad In mMiladi
-                iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdadh & ":" & mRokhdad.@ID & "|2", mRokhdad.@Onvan, 0, 0, 0, 0))
-            Next
+        For Each mRokhdad In Rokhdad.RokhdadhayRooz(My.Settings.RokhdadhyEntekhaby, mDate)
+            iTaghvim.Add(New InfoTaghvimRoozaneh(mRokhdad.NamFileXMLRokhdad & ":" & mRokhdad.ID & "|" & mRokhdad.NoveTaghvim, mRokhdad.Onvan, 0, 0, 0, 0))
         Next
-        mRokhdadha = Nothing
     End Sub
 
     ''' <summary>
