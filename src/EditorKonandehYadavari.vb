@@ -31,6 +31,14 @@ Module EditorKonandehYadavari
     End Sub
 
     ''' <summary>
+    ''' The start a reminder is drawn from on the shown day rooz: a start on an earlier day gives
+    ''' rooz at 00:00. Example: 22:00 on the day before gives 00:00 of rooz.
+    ''' </summary>
+    Public Function ShoroDarRooz(ByVal shoro As String, ByVal rooz As Date) As Date
+        Return If(CDate(shoro).Date < rooz.Date, rooz.Date, CDate(shoro))
+    End Function
+
+    ''' <summary>
     ''' Gives a container grid made by AmadehSaziRoozHarSaat12Qesmat one row for each slot it spans
     ''' and as many columns as the most reminders sharing one of those slots. Its Tag "start|span"
     ''' becomes "rows|columns|slot|slot|...", the form the placing loop reads. Example: "10|3" with

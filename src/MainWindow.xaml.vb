@@ -1,4 +1,4 @@
-Imports System.Windows
+﻿Imports System.Windows
 Imports System.Windows.Input
 Imports SubVaFuncEshteraky
 
@@ -84,7 +84,10 @@ Public Class MainWindow
             End If
             AddHandler CType(e.Content, SabtBarnamehKari).BoroBeModireyatYadavri, AddressOf BoroBeModireyatYadavri
 
+            ' As below: the page is already shown, so the check must not navigate to a blank form.
+            SabtPayam.Tag = "SabtBarnamehKari"
             SabtPayam.IsChecked = True
+            SabtPayam.Tag = Nothing
 
         ElseIf e.Content.ToString.Contains("ModireyatYadavariHa") Then
             AddHandler CType(e.Content, ModireyatYadavariHa).BazgashtBeSabtPayamHa, AddressOf BoroBeSabtYadavari

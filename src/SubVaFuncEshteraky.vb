@@ -483,6 +483,22 @@ FixerAgheyrYab:
         XElm = Nothing
     End Sub
 
+    ''' <summary>
+    ''' The recipients of a reminder's SMS group, each number once: the group holds one item per
+    ''' number and date, so a number queued for several dates is added only the first time.
+    ''' </summary>
+    Function GerftanMobileHa(ByVal IDDasteh As String) As Specialized.StringCollection
+        Dim XDocSMS As XDocument = XDocument.Load(FileManKojast & "\SMS\SMS.xml")
+        Dim SMS = From elm In XDocSMS...<SMS.xsd:Item> Where elm.@IDDasteh = IDDasteh
+        Dim ShomarehMobilHa As New Specialized.StringCollection
+        For Each mMobile As XElement In SMS
+            If Not ShomarehMobilHa.Contains(mMobile.@Mobile) Then ShomarehMobilHa.Add(mMobile.@Mobile)
+        Next
+        SMS = Nothing
+        XDocSMS = Nothing
+        Return ShomarehMobilHa
+    End Function
+
     Sub HazfYadavariAzGooCal(IDDasteh As String)
         Dim XDoc As XDocument = XDocument.Load(FileManKojast & "\GoogleCalendar\GooCal.xml")
         Dim XElm = From XQ In XDoc...<GoogleCalendar.xsd:Item>

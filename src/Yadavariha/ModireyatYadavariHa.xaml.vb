@@ -622,13 +622,16 @@ Public Class ModireyatYadavariHa
     Private Sub HazfMonghazyShodeh()
         Dim xDocYadavary As XDocument = XDocument.Load(FileManKojast & "\Yadavariha\Yadavariha.xml")
         Dim Items = From Item In xDocYadavary.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) Where Item.Descendants(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")).Value < Now
+        ' The alerts of the removed reminders go too, snoozed ones included: an alert left without
+        ' its reminder makes the alert window throw when it falls due.
+        Dim IDhaHazfShodeh = (From Item In Items Select Item.Descendants(XName.Get("ID", "http://tempuri.org/Yadavariha.xsd")).Value).ToList
         If Items.Count > 0 Then Items.Remove()
         xDocYadavary.Save(FileManKojast & "\Yadavariha\Yadavariha.xml")
         Items = Nothing
         xDocYadavary = Nothing
 
         Dim xDocFehrestEntezar As XDocument = XDocument.Load(FileManKojast & "\Yadavariha\FehrestEntezar.xml")
-        Dim ItemsEntezar = From elm In xDocFehrestEntezar.Descendants(XName.Get("ItemEntezar", "http://tempuri.org/FehrestEntezar.xsd")) Where elm.@ZamanYadavari < Now
+        Dim ItemsEntezar = From elm In xDocFehrestEntezar.Descendants(XName.Get("ItemEntezar", "http://tempuri.org/FehrestEntezar.xsd")) Where elm.@ZamanYadavari < Now OrElse IDhaHazfShodeh.Contains(elm.@IDYadavari)
         If ItemsEntezar.Count > 0 Then ItemsEntezar.Remove()
         xDocFehrestEntezar.Save(FileManKojast & "\Yadavariha\FehrestEntezar.xml")
         ItemsEntezar = Nothing

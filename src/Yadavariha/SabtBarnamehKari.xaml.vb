@@ -314,19 +314,6 @@ Partial Public Class SabtBarnamehKari
 		mRoot = Nothing
 		ZakhireKon = Nothing
 	End Sub
-	Private Function GerftanMobileHa(ByVal IDDasteh As String) As Specialized.StringCollection
-		Dim XDocSMS As XDocument = XDocument.Load(FileManKojast & "\SMS\SMS.xml")
-		' This returns one entry per matching SMS item. A number queued for several dates
-		' therefore appears once for each date.
-		Dim SMS = From elm In XDocSMS...<sms:Item> Where elm.@IDDasteh = IDDasteh
-		Dim ShomarehMobilHa As New Specialized.StringCollection
-		For Each mMobile As XElement In SMS
-			ShomarehMobilHa.Add(mMobile.@Mobile)
-		Next
-		SMS = Nothing
-		XDocSMS = Nothing
-		Return ShomarehMobilHa
-	End Function
 	Private Sub BargardandanMaghadirAvalyehCtlHa()
 		cmbSaatShoro.IsEnabled = True
 		cmbDaghigheShoro.IsEnabled = True

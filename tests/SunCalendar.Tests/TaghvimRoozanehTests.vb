@@ -35,4 +35,14 @@ Public Class TaghvimRoozanehTests
         ' The day's last minute still fits the 312 slots.
         Assert.Equal({311, 11, 0}, Radifha("2013-08-31T23:59:00", "2013-09-01T02:00:00", True))
     End Sub
+
+    <Fact>
+    Public Sub SeveralDayReminderStartsAtMidnightOnItsLaterDays()
+        ' 22:00 on 31 August to 01:00 on 2 September: the middle day is filled, the last holds
+        ' 00:00 to 01:00, and the first keeps its own start.
+        Dim shoro As String = "2013-08-31T22:00:00", payan As String = "2013-09-02T01:00:00"
+        Assert.Equal({0, 0, 311}, Radifha(ShoroDarRooz(shoro, #9/1/2013#).ToString("s"), payan))
+        Assert.Equal({0, 0, 12}, Radifha(ShoroDarRooz(shoro, #9/2/2013#).ToString("s"), payan))
+        Assert.Equal(286, Radifha(ShoroDarRooz(shoro, #8/31/2013#).ToString("s"), payan)(0))
+    End Sub
 End Class

@@ -85,6 +85,20 @@ Public Class YadavariTests
         Assert.Equal("3=0", Mande("GoogleCalendar\GooCal.xml", "IDGooCal"))
     End Sub
 
+    <Fact>
+    Public Sub GerftanMobileHa_EachNumberOnceWhateverItsDates()
+        ' A reminder to two numbers on three dates stores six items; editing it loads two numbers.
+        Dim items As String = ""
+        For Each mobile In {"09121111111", "09352222222"}
+            For Each rooz In {"01", "02", "03"}
+                items &= "<Item IDDasteh=""g"" Mobile=""" & mobile & """ TarikhSMS=""2030-01-" & rooz & "T09:00:00""/>"
+            Next
+        Next
+        Benevis("SMS\SMS.xml", "<SMS xmlns=""http://tempuri.org/SMS.xsd"">" & items & "<Item IDDasteh=""h"" Mobile=""09190000000""/></SMS>")
+
+        Assert.Equal({"09121111111", "09352222222"}, GerftanMobileHa("g").Cast(Of String))
+    End Sub
+
 #End Region
 
 #Region "MohasebehTarikhYadavari"

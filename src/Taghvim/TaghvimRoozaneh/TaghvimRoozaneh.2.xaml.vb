@@ -263,7 +263,8 @@ Partial Public Class TaghvimRoozaneh
         For Each lyt As XElement In TozihatHa
 
             ' Only multi-day Tekrar 0 items reach this point, since single-day ones were
-            ' removed above. They keep their stored dates.
+            ' removed above. They keep their stored end; on a day after the first they start at
+            ' the shown day's 00:00, and the end on a later day fills the day to its last row.
             If lyt.<Tekrar>.Value = 0 Then
 
                 'تعریف Xml
@@ -273,7 +274,7 @@ Partial Public Class TaghvimRoozaneh
                                        <Matn><%= lyt.<Matn>.Value %></Matn>
                                        <Koja><%= lyt.<Koja>.Value %></Koja>
                                        <TamamRooz><%= lyt.<TamamRooz> %></TamamRooz>
-                                       <TarikhShoro><%= lyt.<TarikhShoro>.Value %></TarikhShoro>
+                                       <TarikhShoro><%= ShoroDarRooz(lyt.<TarikhShoro>.Value, rozMiladi) %></TarikhShoro>
                                        <TarikhPayan><%= lyt.<TarikhPayan>.Value %></TarikhPayan>
                                        <Tekrar><%= lyt.<Tekrar>.Value %></Tekrar>
                                        <Vazeyat><%= lyt.<Vazeyat>.Value %></Vazeyat>
