@@ -72,6 +72,9 @@ Public Class SabtVaVirayeshTelephone
                 lstShomarehHa.Items.Add(lstbItem)
             Next
         End If
+        ' The details tab may never load, so the picker gets its date (the stored birthday or
+        ' today) here; btnOK builds the birthday from it.
+        NegahDarandehTarikh1.BoroeBeTarikh(Shamsi.GetYear(NegahDarandehTarikh1.TarikhMaghsad), CByte(Shamsi.GetMonth(NegahDarandehTarikh1.TarikhMaghsad)), CByte(Shamsi.GetDayOfMonth(NegahDarandehTarikh1.TarikhMaghsad)))
         TaghirZaban(True)
     End Sub
     ''' <summary>
@@ -256,7 +259,7 @@ Public Class SabtVaVirayeshTelephone
             .ShomarehSabetKar = txtSabetKar.Text.Trim
             .ShomarehSabetKhaneh = txtSabetKhaneh.Text.Trim
             ' IIf evaluates both arguments, so the Persian date is built even when the box is
-            ' unchecked. The picker must always hold a valid year, month and day. Nothing becomes
+            ' unchecked; the form's Loaded gives the picker a valid date. Nothing becomes
             ' Date.MinValue, which the load step reads back as no birthday.
             .Tavalod = CDate(IIf(chTavalod.IsChecked.Value, New Date(NegahDarandehTarikh1.SalEntekhaby, NegahDarandehTarikh1.MahEntekhaby, NegahDarandehTarikh1.RoozEntekhaby, New Globalization.PersianCalendar), Nothing))
             .Website = txtWebSite.Text.Trim
