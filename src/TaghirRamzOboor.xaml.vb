@@ -51,6 +51,10 @@ Partial Public Class TaghirRamzOboor
         Javab = Nothing
         Servis_SunCal = Nothing
 
+        ' Later SMS and account calls send the stored password.
+        My.Settings.RamzSMS = RamzJadid
+        My.Settings.Save()
+
         SubVaFuncEshteraky.TaghirZaban(True)
         Me.DialogResult = True
 

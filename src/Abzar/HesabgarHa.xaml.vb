@@ -314,18 +314,18 @@ Partial Public Class HesabgarHa
                 Catch ex As Exception
                     Return "تعداد هفته مورد نظر معتبر نیست ."
                 End Try
-            ' Month and year steps are applied to the Gregorian date, not in the Solar Hijri
-            ' calendar. AddMonths clamps to the last valid day, so 31 January plus one month gives
-            ' 28 or 29 February. AddYears from 29 February gives 28 February.
+            ' Month and year steps are taken in the Solar Hijri calendar. AddMonths clamps to the
+            ' month's last day, so 31 Shahrivar plus one month gives 30 Mehr. AddYears from 30
+            ' Esfand of a leap year gives 29 Esfand.
             Case 2 'ماه
                 Try
-                    mDateVorody = mDateVorody.AddMonths(Tedad)
+                    mDateVorody = Shamsi.AddMonths(mDateVorody, Tedad)
                 Catch ex As Exception
                     Return "تعداد ماه مورد نظر معتبر نیست ."
                 End Try
             Case 3 'سال
                 Try
-                    mDateVorody = mDateVorody.AddYears(Tedad)
+                    mDateVorody = Shamsi.AddYears(mDateVorody, Tedad)
                 Catch ex As Exception
                     Return "تعداد سال مورد نظر معتبر نیست ."
                 End Try

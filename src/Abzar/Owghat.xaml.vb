@@ -314,7 +314,7 @@ Partial Public Class Owghat
         ' the year picker is disabled outside year mode.
         Dim dtMahJari As New Date(SalJary, MahJary, 1, (New PersianCalendar))
 
-        Dim RoozhayiKeDarMahMojod As IEnumerable(Of Date) = (From i In Enumerable.Range(0, Shamsi.GetDaysInMonth(dtMahJari.Year, dtMahJari.Month)) Select dtMahJari.AddDays(i))
+        Dim RoozhayiKeDarMahMojod As IEnumerable(Of Date) = (From i In Enumerable.Range(0, Shamsi.GetDaysInMonth(SalJary, MahJary)) Select dtMahJari.AddDays(i))
 
         Dim AzaanSobh As String = Nothing
         Dim Toloo As String = Nothing
