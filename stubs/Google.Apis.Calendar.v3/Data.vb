@@ -1,5 +1,5 @@
 ' Stand-in for Google.Apis.Calendar.v3.Data: the JSON resources of the Calendar v3 REST API that the
-' app reads and writes (an events list, an event, its start/end and its extended properties).
+' app reads and writes (an events list, an event, its start/end, its reminders and its extended properties).
 Imports System.Globalization
 Imports Google.Apis.Requests
 Imports Newtonsoft.Json
@@ -47,6 +47,9 @@ Namespace Google.Apis.Calendar.v3.Data
         <JsonProperty("extendedProperties")>
         Public Overridable Property ExtendedProperties As ExtendedPropertiesData
 
+        <JsonProperty("reminders")>
+        Public Overridable Property Reminders As RemindersData
+
         <JsonProperty("etag")>
         Public Overridable Property ETag As String Implements IDirectResponseSchema.ETag
 
@@ -61,6 +64,24 @@ Namespace Google.Apis.Calendar.v3.Data
             <JsonProperty("shared")>
             Public Overridable Property [Shared] As IDictionary(Of String, String)
         End Class
+
+        ''' <summary>The event's reminders: the calendar's default ones, or Overrides in their place.</summary>
+        Public Class RemindersData
+            <JsonProperty("useDefault")>
+            Public Overridable Property UseDefault As Boolean?
+
+            <JsonProperty("overrides")>
+            Public Overridable Property [Overrides] As IList(Of EventReminder)
+        End Class
+    End Class
+
+    ''' <summary>One reminder: Method "popup" or "email", Minutes before the event's start.</summary>
+    Public Class EventReminder
+        <JsonProperty("method")>
+        Public Overridable Property Method As String
+
+        <JsonProperty("minutes")>
+        Public Overridable Property Minutes As Integer?
     End Class
 
     ''' <summary>

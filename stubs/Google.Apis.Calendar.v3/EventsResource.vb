@@ -1,5 +1,6 @@
 ' Stand-in for Google.Apis.Calendar.v3: the Events resource of the Calendar v3 REST API, with the
-' list, get and update requests the app calls (GET/GET/PUT on calendars/{calendarId}/events[/{eventId}]).
+' list, get, update, insert and delete requests the app calls (GET/GET/PUT/POST/DELETE on
+' calendars/{calendarId}/events[/{eventId}]).
 Imports Google.Apis.Discovery
 Imports Google.Apis.Requests
 Imports Google.Apis.Services
@@ -28,6 +29,16 @@ Namespace Google.Apis.Calendar.v3
         ''' <summary>Replaces one event with body (the whole resource, as the API's update does).</summary>
         Public Overridable Function Update(ByVal body As Data.Event, ByVal calendarId As String, ByVal eventId As String) As UpdateRequest
             Return New UpdateRequest(service, body, calendarId, eventId)
+        End Function
+
+        ''' <summary>Adds body as a new event; the answer is the event as Google keeps it, with its Id.</summary>
+        Public Overridable Function Insert(ByVal body As Data.Event, ByVal calendarId As String) As InsertRequest
+            Return New InsertRequest(service, body, calendarId)
+        End Function
+
+        ''' <summary>Deletes one event.</summary>
+        Public Overridable Function Delete(ByVal calendarId As String, ByVal eventId As String) As DeleteRequest
+            Return New DeleteRequest(service, calendarId, eventId)
         End Function
 
         ''' <summary>Adds a parameter definition the request builder checks its values against.</summary>
@@ -76,6 +87,10 @@ Namespace Google.Apis.Calendar.v3
             <RequestParameter("orderBy", RequestParameterType.Query)>
             Public Overridable Property OrderBy As OrderByEnum?
 
+            ''' <summary>Only events whose private extended properties hold these, each "name=value".</summary>
+            <RequestParameter("privateExtendedProperty", RequestParameterType.Query)>
+            Public Overridable Property PrivateExtendedProperty As Repeatable(Of String)
+
             Public Overrides ReadOnly Property MethodName As String
                 Get
                     Return "list"
@@ -102,6 +117,7 @@ Namespace Google.Apis.Calendar.v3
                 AfzoodanParameter(RequestParameters, "showDeleted", "query", False)
                 AfzoodanParameter(RequestParameters, "singleEvents", "query", False)
                 AfzoodanParameter(RequestParameters, "orderBy", "query", False)
+                AfzoodanParameter(RequestParameters, "privateExtendedProperty", "query", False)
             End Sub
         End Class
 
@@ -180,6 +196,92 @@ Namespace Google.Apis.Calendar.v3
             Public Overrides ReadOnly Property HttpMethod As String
                 Get
                     Return "PUT"
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property RestPath As String
+                Get
+                    Return "calendars/{calendarId}/events/{eventId}"
+                End Get
+            End Property
+
+            Protected Overrides Sub InitParameters()
+                MyBase.InitParameters()
+                AfzoodanParameter(RequestParameters, "calendarId", "path", True)
+                AfzoodanParameter(RequestParameters, "eventId", "path", True)
+            End Sub
+        End Class
+
+        ''' <summary>POST calendars/{calendarId}/events with the new event as the JSON body.</summary>
+        Public Class InsertRequest
+            Inherits ClientServiceRequest(Of Data.Event)
+
+            Public Sub New(ByVal service As IClientService, ByVal body As Data.Event, ByVal calendarId As String)
+                MyBase.New(service)
+                Me.Body = body
+                Me.CalendarId = calendarId
+                InitParameters()
+            End Sub
+
+            Public Property Body As Data.Event
+
+            <RequestParameter("calendarId", RequestParameterType.Path)>
+            Public Overridable Property CalendarId As String
+
+            Protected Overrides Function GetBody() As Object
+                Return Body
+            End Function
+
+            Public Overrides ReadOnly Property MethodName As String
+                Get
+                    Return "insert"
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property HttpMethod As String
+                Get
+                    Return "POST"
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property RestPath As String
+                Get
+                    Return "calendars/{calendarId}/events"
+                End Get
+            End Property
+
+            Protected Overrides Sub InitParameters()
+                MyBase.InitParameters()
+                AfzoodanParameter(RequestParameters, "calendarId", "path", True)
+            End Sub
+        End Class
+
+        ''' <summary>DELETE calendars/{calendarId}/events/{eventId}; the answer has an empty body.</summary>
+        Public Class DeleteRequest
+            Inherits ClientServiceRequest(Of String)
+
+            Public Sub New(ByVal service As IClientService, ByVal calendarId As String, ByVal eventId As String)
+                MyBase.New(service)
+                Me.CalendarId = calendarId
+                Me.EventId = eventId
+                InitParameters()
+            End Sub
+
+            <RequestParameter("calendarId", RequestParameterType.Path)>
+            Public Overridable Property CalendarId As String
+
+            <RequestParameter("eventId", RequestParameterType.Path)>
+            Public Overridable Property EventId As String
+
+            Public Overrides ReadOnly Property MethodName As String
+                Get
+                    Return "delete"
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property HttpMethod As String
+                Get
+                    Return "DELETE"
                 End Get
             End Property
 
