@@ -5,7 +5,8 @@ Imports SunCalendar.ServiceSunCal
 ''' The sync dialog of the reminders' SMS (SMS\SMS.xml). Items still to be synced (Vazeyat 127) are
 ''' sent to the service as scheduled messages, and items deleted here (Vazeyat -127) are deleted on
 ''' the service. ShowDialog returns True once every item went through; the callers then clear
-''' NiazBeHamgamSazi.
+''' NiazBeHamgamSazi. When NiazBeHamgamSaziGoogleCalendar is set, the Google pass over
+''' GoogleCalendar\GooCal.xml follows (TavabeGooCal.HamahangSaziGooCal) and clears that flag itself.
 ''' </summary>
 Partial Public Class HamahangSaziSMS
 
@@ -72,7 +73,17 @@ Partial Public Class HamahangSaziSMS
                 xDoc.Save(FileManKojast & "\SMS\SMS.xml")
             Next
 
-        Catch WebEx As Net.WebException
+            ' Signs in and builds the service through the import window's own code.
+            If My.Settings.NiazBeHamgamSaziGoogleCalendar Then
+                txtbInfo.Text = "در حال هماهنگ سازی با تقویم گوگل ..."
+                System.Windows.Forms.Application.DoEvents()
+                ImportFromGoogleCalendar.initGoogleCalService()
+                TavabeGooCal.HamahangSaziGooCal(ImportFromGoogleCalendar.service)
+                My.Settings.NiazBeHamgamSaziGoogleCalendar = False
+                My.Settings.Save()
+            End If
+
+        Catch WebEx As Exception When TypeOf WebEx Is Net.WebException OrElse TypeOf WebEx Is Net.Http.HttpRequestException
 
             VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
             txtbInfo.Text = "عدم وجود ارتباط"

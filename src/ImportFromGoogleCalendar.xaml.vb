@@ -12,9 +12,10 @@ Imports System.Windows
 Partial Public Class ImportFromGoogleCalendar
 
     Private dt As New List(Of ImportGooCalItem)
-    Private scopes As IList(Of String) = New List(Of String)
-    Private service As CalendarService
-    Const primaryCal As String = "primary"
+    ' Shared with the sync dialog (HamahangSaziSMS), which signs in and builds the service through them.
+    Private Shared scopes As IList(Of String) = New List(Of String)
+    Friend Shared service As CalendarService
+    Friend Const primaryCal As String = "primary"
 
     Private Sub GetEventByDate(ByVal dAz As DateTime, ByVal dTa As DateTime)
         dt.Clear()
@@ -45,7 +46,7 @@ Partial Public Class ImportFromGoogleCalendar
         dtYadavariHa.Items.Refresh()
     End Sub
 
-    Private Function loginGoogleCal() As UserCredential
+    Private Shared Function loginGoogleCal() As UserCredential
         scopes.Add(CalendarService.Scope.Calendar)
         Dim credential As UserCredential
         Dim clientSec As New ClientSecrets() With {.ClientId = "YOUR_CLIENT_ID.apps.googleusercontent.com",
@@ -54,7 +55,9 @@ Partial Public Class ImportFromGoogleCalendar
         Return credential
     End Function
 
-    Private Sub initGoogleCalService()
+    Friend Shared Sub initGoogleCalService()
+        ' The service is shared, so a failed sign-in must not leave an earlier one (say, from before a logout).
+        service = Nothing
         Try
             service = New CalendarService(New BaseClientService.Initializer With {.HttpClientInitializer = loginGoogleCal(),
                                                                                   .ApplicationName = "SunCalendar"})
