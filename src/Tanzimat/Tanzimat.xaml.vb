@@ -1010,21 +1010,18 @@ Public Class Tanzimat
     End Sub
 
     ''' <summary>
-    ''' Deletes the folder where the Google APIs FileDataStore named "SunCalendar" keeps its tokens.
-    ''' With False, that folder sits under the user's application data.
+    ''' Deletes the token the Google sign-in saved (key "user") from the Google APIs FileDataStore
+    ''' named "SunCalendar". With False, that store is the folder %APPDATA%\SunCalendar, which also
+    ''' holds the app's own data, so only that one entry is deleted, never the folder.
     ''' </summary>
     Private Sub btnKhoroojAzHesabGooCal_Click(sender As Object, e As RoutedEventArgs) Handles btnKhoroojAzHesabGooCal.Click
 
-        If Not My.Settings.NamKarbariHesabGoogle Is "" Then
+        Dim Pejvand As New Google.Apis.Util.Store.FileDataStore("SunCalendar", False)
+        If Pejvand.GetAsync(Of Google.Apis.Auth.OAuth2.Responses.TokenResponse)("user").Result IsNot Nothing Then
 
             If System.Windows.MessageBox.Show("از حساب خود خارج می شوید ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = MessageBoxResult.Yes Then
 
-                Dim Pejvand As New Google.Apis.Util.Store.FileDataStore("SunCalendar", False)
-                If My.Computer.FileSystem.DirectoryExists(Pejvand.FolderPath) Then
-
-                    My.Computer.FileSystem.DeleteDirectory(Pejvand.FolderPath, FileIO.DeleteDirectoryOption.DeleteAllContents)
-
-                End If
+                Pejvand.DeleteAsync(Of Google.Apis.Auth.OAuth2.Responses.TokenResponse)("user").Wait()
 
             End If
         End If
