@@ -72,7 +72,7 @@ Class AkharinVazeyat
             For Each xe As XElement In bastehaysSMS
 
                 ' Any code below -1 is an error reply. Throwing jumps to the catch, which shows
-                ' the first negative code and stops the update.
+                ' the first code below -1 and stops the update.
                 If intVazeyatha(i) >= -1 Then
 
                     If intVazeyatha(i) = -1 Then
@@ -105,15 +105,20 @@ Class AkharinVazeyat
             VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
             txtbInfo.Text = "عدم وجود ارتباط"
             System.Windows.Forms.Application.DoEvents()
+            Exit Sub
 
         Catch ex As Exception
 
             VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
 
 
-            ' Code -30 opens the login window; other negative codes leave the dialog open without
-            ' saving.
-            Dim vazeyatBargashty = From s As Integer In intVazeyatha Where s < 0
+            ' A fault before any reply leaves the dialog open. Code -30 opens the login window;
+            ' other codes below -1 leave the dialog open without saving.
+            If intVazeyatha Is Nothing Then
+                txtbInfo.Text = "خطای نا مشخص"
+                Exit Sub
+            End If
+            Dim vazeyatBargashty = From s As Integer In intVazeyatha Where s < -1
 
             If vazeyatBargashty.Count > 0 Then
                 txtbInfo.Text = TabdilBargashtySMSBeTozih(vazeyatBargashty.ElementAt(0))

@@ -122,7 +122,7 @@ Class ErsalPayam
 
                             Item.@Vazeyat = -126
                             Item.@Yekta = AarayehYekta(Shomareh)
-                            Item.@TarikhErsal = Now
+                            Item.@TarikhErsal = Now.ToString("s")
                             Shomareh += 1
 
                         Else
