@@ -12,7 +12,7 @@ Partial Public Class ExportShomareh : Inherits System.Windows.Window
         Dim result As Nullable(Of Boolean)
         With dlg
             ' The False call is made before the dialog opens. The matching TaghirZaban(True)
-            ' further down runs only on the path where a file was chosen and saved.
+            ' further down runs when a file was chosen and saved, and when the dialog is cancelled.
             TaghirZaban(False)
             .CheckPathExists = True
             .DefaultExt = ""
@@ -294,6 +294,8 @@ Partial Public Class ExportShomareh : Inherits System.Windows.Window
                 ' Setting DialogResult closes this window and reports success to the caller. It is
                 ' valid only when the window was opened with ShowDialog.
                 DialogResult = True
+            Else
+                TaghirZaban(True)
             End If
         End With
         dlg = Nothing

@@ -51,20 +51,19 @@ Partial Public Class ImportShomareh
             Dim CodeCehsSabtShode As List(Of ItemAshkhas) = New List(Of ItemAshkhas)
             Dim i As Integer
 
-            ' ExpandedRowCount counts the header row too, so ExpandedRowCount="4" gives MaxI = 3
-            ' and reads data rows 1 to 3. The blank template has a count of 1, so MaxI is 0 and
-            ' the loop does not run, which also keeps the progress division from seeing zero.
-            Dim MaxI As Integer = WS...<ss:Table>.@ss:ExpandedRowCount - 1
+            ' The Row elements include the header row, so four of them give MaxI = 3 and read data
+            ' rows 1 to 3. The blank template has one Row, so MaxI is 0 and the loop does not run,
+            ' which also keeps the progress division from seeing zero.
+            Dim MaxI As Integer = WS...<ss:Table>...<ss:Row>.Count - 1
 
             ' TaskbarItemInfo is declared in the XAML, which is why it can be used here without a
             ' null check.
             Me.TaskbarItemInfo.ProgressState = TaskbarItemProgressState.Normal
             For i = 1 To MaxI
                 Me.TaskbarItemInfo.ProgressValue = (i * 50) / MaxI
-                ' ElementAt(i) takes the i-th Row element, not the row numbered i. Rows must
-                ' therefore be stored one after another without gaps. A row with no cells gives -1
-                ' here, so the inner loop is skipped and a contact holding only its new ID is
-                ' still added.
+                ' ElementAt(i) takes the i-th Row element, not the row numbered i, so a blank row
+                ' that the file leaves out is skipped. A row with no cells gives -1 here, so the
+                ' inner loop is skipped and a contact holding only its new ID is still added.
                 Dim NAsliTedadSotun As Integer = WS...<ss:Table>...<ss:Row>.ElementAt(i)...<ss:Cell>.Count - 1
 
                 Dim KasiKeMashghoolBeSabtAst As ItemAshkhas = New ItemAshkhas
@@ -97,8 +96,8 @@ Partial Public Class ImportShomareh
                         Case 4 'موبایل
                             KasiKeMashghoolBeSabtAst.Mobile = MobileMotabar(WS...<ss:Table>...<ss:Row>.ElementAt(i)...<ss:Cell>.ElementAt(jj)...<ss:Data>.Value)
                         Case 5 'تاریخ تولد
-                            ' CDate throws on text it cannot read as a date. Only IOException is
-                            ' caught in this method, so that error leaves it.
+                            ' CDate throws on text it cannot read as a date; the catch below shows
+                            ' that error and nothing is imported.
                             KasiKeMashghoolBeSabtAst.Tavalod = CDate(WS...<ss:Table>...<ss:Row>.ElementAt(i)...<ss:Cell>.ElementAt(jj)...<ss:Data>.Value)
                         Case 6 'ایمیل
                             KasiKeMashghoolBeSabtAst.Email = WS...<ss:Table>...<ss:Row>.ElementAt(i)...<ss:Cell>.ElementAt(jj)...<ss:Data>.Value
@@ -151,20 +150,20 @@ Partial Public Class ImportShomareh
 
             i = Nothing
             ' An empty list still reaches the save, which writes the phone book back unchanged.
-            SabtItemHayJadid(CodeCehsSabtShode, IDGorooh)
+            If Not SabtItemHayJadid(CodeCehsSabtShode, IDGorooh) Then Return False
             CodeCehsSabtShode.Clear()
-        Catch ex As System.IO.IOException
+        Catch ex As Exception
 
             MsgBox(ex.Message)
+            Return False
         End Try
 
-        ' True is returned even after an IOException was shown, and SabtItemHayJadid handles its
-        ' own errors. False comes only from a file with no worksheet, so only that case keeps the
-        ' dialog open.
+        ' False, which keeps the dialog open, comes from a file with no worksheet, an error shown
+        ' above or a save that SabtItemHayJadid reported as failed.
         Return True
     End Function
 
-    Private Sub SabtItemHayJadid(iAshkhas As List(Of ItemAshkhas), Optional IDGorooh As String = Nothing)
+    Private Function SabtItemHayJadid(iAshkhas As List(Of ItemAshkhas), Optional IDGorooh As String = Nothing) As Boolean
         Dim x = XDocument.Load(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
         Dim ns As XNamespace = x.Root.Name.NamespaceName
 
@@ -216,11 +215,12 @@ Partial Public Class ImportShomareh
                 TaskbarItemInfo.ProgressValue = (ii * 50) / iAshkhas.Count
             Next
             ' The file is saved only after every item has been added. Any exception in the loop
-            ' skips the save, so the phone book on disk is left as it was.
+            ' skips the save, so the phone book on disk is left as it was and False is returned.
             x.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
         Catch ex As Exception
 
             MessageBox.Show("خطایی در ورود داده ها بوجود آماده است لطفا برای بررسی خطا متن زیر را برای ما ارسال کنید" & vbCr & ex.Message, "توجه", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading)
+            Return False
         End Try
 
         GoroohItem = Nothing
@@ -228,8 +228,8 @@ Partial Public Class ImportShomareh
         AshkhasItems = Nothing
         ns = Nothing
 
-
-    End Sub
+        Return True
+    End Function
 #End Region
 
 #Region "شناسایی گروه ها"
@@ -421,12 +421,14 @@ Partial Public Class ImportShomareh
                                        </Workbook>
                 ExD.Save(.FileName)
                 ExD = Nothing
-                ' TaghirZaban(True) runs only when the file was saved; a cancelled dialog skips
-                ' it.
+                ' TaghirZaban(True) runs here when the file was saved, and below when the dialog is
+                ' cancelled.
                 TaghirZaban(True)
                 ' Setting DialogResult closes the window, which works only when it was opened with
                 ' ShowDialog.
                 DialogResult = True
+            Else
+                TaghirZaban(True)
             End If
 
         End With
