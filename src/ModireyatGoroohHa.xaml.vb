@@ -100,7 +100,7 @@ Partial Public Class ModireyatGoroohHa
         Dim msg As String = String.Format("{0} {1} {2}", "آیا مایل به حذف گروه", lstGorooh.SelectedItem.content, "هستید ؟")
         Dim msgres As MessageBoxResult = MessageBox.Show(msg, "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading)
         If msgres = MessageBoxResult.Yes Then
-            txtNamGorooh.Tag = Nothing
+            btnAfzoodanGorooh.Tag = Nothing
             txtNamGorooh.Text = ""
             txtNamGorooh.Focus()
 

@@ -8,6 +8,10 @@ Public Class SabtVaVirayeshTelephone
     ''' Guid.Empty means a new contact. The caller sets an existing ID to edit that contact.
     ''' </summary>
     Public ID As Guid = Guid.Empty
+    ''' <summary>
+    ''' The row of lstShomarehHa that Virayesh opened for editing.
+    ''' </summary>
+    Private SatrVirayesh As Integer
     Private Sub SabtVaVirayeshTelephone_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
 
         ' A new contact has nothing to summarize, so the summary tab is hidden and the details tab
@@ -184,14 +188,14 @@ Public Class SabtVaVirayeshTelephone
         ' An empty number or an unselected type adds nothing.
         If txtSayerShomarehHa.Text = "" Or cmbNoveShomareh.SelectedIndex = -1 Then Exit Sub
 
-        ' "edit" is set by Virayesh and means the selected row is replaced. The selection must
-        ' still be on the row being edited.
+        ' "edit" is set by Virayesh and means the row it opened, SatrVirayesh, is replaced, even
+        ' when another row was selected since.
         Select Case txtSayerShomarehHa.Tag
             Case "edit"
                 ' Tag holds the combo box index, saved as Kar. Reordering cmbNoveShomareh's items
                 ' would change the type of every stored number.
                 Dim lstbItem As New ListBoxItem With {.Content = txtSayerShomarehHa.Text, .Tag = cmbNoveShomareh.SelectedIndex}
-                lstShomarehHa.Items(lstShomarehHa.SelectedIndex) = lstbItem
+                lstShomarehHa.Items(SatrVirayesh) = lstbItem
                 lstShomarehHa.ScrollIntoView(lstbItem)
             Case Else
                 Dim lstbItem As New ListBoxItem With {.Content = txtSayerShomarehHa.Text, .Tag = cmbNoveShomareh.SelectedIndex}
@@ -213,6 +217,7 @@ Public Class SabtVaVirayeshTelephone
         cmbNoveShomareh.SelectedIndex = lstbItemVirayesht.Tag
         txtSayerShomarehHa.Text = lstbItemVirayesht.Content
         txtSayerShomarehHa.Tag = "edit"
+        SatrVirayesh = lstShomarehHa.SelectedIndex
         txtSayerShomarehHa.Focus()
     End Sub
 
@@ -306,9 +311,11 @@ Public Class SabtVaVirayeshTelephone
             Dim bmp As New BitmapImage
             bmp.BeginInit()
             bmp.StreamSource = IO.File.OpenRead(aFD.FileName)
-            ' OnLoad makes EndInit read the whole file, so it must be set before EndInit.
+            ' OnLoad makes EndInit read the whole file, so it must be set before EndInit, and the
+            ' file can be closed after it.
             bmp.CacheOption = BitmapCacheOption.OnLoad
             bmp.EndInit()
+            bmp.StreamSource.Dispose()
             imgVoroodAks.Tag = BitmapToBase64(bmp)
             imgVoroodAks.Source = bmp
             imgAks.Source = bmp

@@ -261,6 +261,9 @@ Public Class ctlShomareh
             txtShomareh.Text = "شماره مورد نظر را وارد کنید ."
         Else
             txtShomareh.Visibility = Windows.Visibility.Hidden
+            ' The hidden box gets the placeholder back too, so Afzoodan adds the selected groups
+            ' even when the box was cleared in number mode.
+            txtShomareh.Text = "شماره مورد نظر را وارد کنید ."
             JostejooDarGorooh()
         End If
     End Sub
@@ -308,8 +311,16 @@ Public Class ctlShomareh
         txtSearch.ToolTip = String.Format("{0} {1} {2}", "برای جستجو کلید", "Enter", "را بفشارید.")
     End Sub
 
+    ''' <summary>
+    ''' The search grid that already has the click handler, so reopening the popup does not add it
+    ''' again.
+    ''' </summary>
+    Private grdSearchBaJostejoo As Grid
+
     Private Sub popupShomareh_Opened(sender As Object, e As EventArgs) Handles popupShomareh.Opened
         Dim grdSearch As Grid = CType(txtSearch.Template.FindName("grdSearch", txtSearch), Grid)
+        If grdSearch Is grdSearchBaJostejoo Then Exit Sub
+        grdSearchBaJostejoo = grdSearch
         AddHandler grdSearch.MouseDown, Sub(s, z)
                                             Try
                                                 If tbtnJostejoo.Tag = 0 Then
