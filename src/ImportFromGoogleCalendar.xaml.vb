@@ -29,19 +29,25 @@ Partial Public Class ImportFromGoogleCalendar
         request.SingleEvents = True
         request.OrderBy = EventsResource.ListRequest.OrderByEnum.StartTime
 
-        ' List events.
-        Dim events As Events = request.Execute()
-        For Each eventItem As [Event] In events.Items
-            Try
-                Dim khata As Boolean = eventItem.ExtendedProperties.[Private].Keys.Contains("SunCalSyncID")
-            Catch ex As Exception
-                If eventItem.Start.Date IsNot Nothing Then
-                    dt.Add(New ImportGooCalItem(eventItem.Id, False, eventItem.Summary, eventItem.Location, eventItem.Description, eventItem.Start.Date, eventItem.End.Date, True))
-                Else
-                    dt.Add(New ImportGooCalItem(eventItem.Id, False, eventItem.Summary, eventItem.Location, eventItem.Description, eventItem.Start.DateTime.ToString, eventItem.End.DateTime.ToString, False))
-                End If
-            End Try
-        Next
+        ' List events, page by page: Google splits a long range into pages, each naming the next.
+        Dim events As Events
+        Do
+            events = request.Execute()
+            For Each eventItem As [Event] In events.Items
+                Try
+                    ' An event already imported holds SunCalSyncID; the lookup throws for any other,
+                    ' and that event is listed.
+                    Dim syncID As String = eventItem.ExtendedProperties.[Private]("SunCalSyncID")
+                Catch ex As Exception
+                    If eventItem.Start.Date IsNot Nothing Then
+                        dt.Add(New ImportGooCalItem(eventItem.Id, False, eventItem.Summary, eventItem.Location, eventItem.Description, eventItem.Start.Date, eventItem.End.Date, True))
+                    Else
+                        dt.Add(New ImportGooCalItem(eventItem.Id, False, eventItem.Summary, eventItem.Location, eventItem.Description, eventItem.Start.DateTime.ToString, eventItem.End.DateTime.ToString, False))
+                    End If
+                End Try
+            Next
+            request.PageToken = events.NextPageToken
+        Loop While events.NextPageToken IsNot Nothing
         dtYadavariHa.DataContext = dt
         dtYadavariHa.Items.Refresh()
     End Sub
@@ -195,6 +201,9 @@ Partial Public Class ImportFromGoogleCalendar
             GetEventByDate(ShamsiToMiladi(dtpAz.SalEntekhaby, dtpAz.MahEntekhaby, dtpAz.RoozEntekhaby), New Date(Dtamrooz.Year, Dtamrooz.Month, Dtamrooz.Day, 23, 59, 59))
         Catch ex As Exception
             Debug.WriteLine("Khata Dar Etesal Be Google Calendar" & vbCr & ex.Message)
+            ' The list was cleared, so it is redrawn empty; a failed sign-in was shown by initGoogleCalService.
+            dtYadavariHa.Items.Refresh()
+            If service IsNot Nothing Then MsgBox(ex.Message)
         End Try
         Dtamrooz = Nothing
     End Sub
@@ -215,6 +224,7 @@ Partial Public Class ImportFromGoogleCalendar
             Next
         Catch ex As Exception
             Debug.WriteLine("Kata Dar Sabt Yadavriha Daryafti Az Google Calendar")
+            MsgBox(ex.Message)
         End Try
         dtYadavariHa.Items.Refresh()
     End Sub

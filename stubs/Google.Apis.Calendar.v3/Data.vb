@@ -14,6 +14,10 @@ Namespace Google.Apis.Calendar.v3.Data
         <JsonProperty("items")>
         Public Overridable Property Items As IList(Of [Event])
 
+        ''' <summary>The token that asks for the next page; Nothing on the last page.</summary>
+        <JsonProperty("nextPageToken")>
+        Public Overridable Property NextPageToken As String
+
         <JsonProperty("etag")>
         Public Overridable Property ETag As String Implements IDirectResponseSchema.ETag
     End Class

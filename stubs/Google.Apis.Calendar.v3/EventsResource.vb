@@ -91,6 +91,10 @@ Namespace Google.Apis.Calendar.v3
             <RequestParameter("privateExtendedProperty", RequestParameterType.Query)>
             Public Overridable Property PrivateExtendedProperty As Repeatable(Of String)
 
+            ''' <summary>The page to return: the NextPageToken of the page before it.</summary>
+            <RequestParameter("pageToken", RequestParameterType.Query)>
+            Public Overridable Property PageToken As String
+
             Public Overrides ReadOnly Property MethodName As String
                 Get
                     Return "list"
@@ -118,6 +122,7 @@ Namespace Google.Apis.Calendar.v3
                 AfzoodanParameter(RequestParameters, "singleEvents", "query", False)
                 AfzoodanParameter(RequestParameters, "orderBy", "query", False)
                 AfzoodanParameter(RequestParameters, "privateExtendedProperty", "query", False)
+                AfzoodanParameter(RequestParameters, "pageToken", "query", False)
             End Sub
         End Class
 
