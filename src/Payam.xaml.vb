@@ -173,7 +173,7 @@ Partial Public Class Payam
         ' Only when the mini calendar is pinned; only the first open window whose name contains
         ' wMinCal is refreshed.
         If My.Settings.PinMinCal Then
-            Dim minCal As New wMinCal
+            Dim minCal As wMinCal = Nothing
             For Each ctrl As Window In Application.Current.Windows
                 If ctrl.ToString.Contains("wMinCal") Then
                     minCal = CType(ctrl, wMinCal)

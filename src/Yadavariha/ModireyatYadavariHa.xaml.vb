@@ -408,6 +408,8 @@ Public Class ModireyatYadavariHa
         Dim Serversms As New WebServiceSunCalendar
         Dim Vazeyat As String = Nothing
         For Each Item In ItemsSMS
+            ' Cleared for each item, so a call that fails without a reply shows no earlier item's reply.
+            Vazeyat = Nothing
             Try
                 ' Yekta is the id the service uses for one SMS. Replies 1, 2 and 3 become the
                 ' local status codes 30, 31 and 32. Any other positive reply leaves the status
@@ -427,7 +429,7 @@ Public Class ModireyatYadavariHa
                     Throw New Exception
                 End If
             Catch ex As Exception
-                ' Vazeyat is still Nothing when the first call fails without a reply, which
+                ' Vazeyat is still Nothing when this item's call fails without a reply, which
                 ' selects the "no connection" text.
                 If Vazeyat IsNot Nothing Then
                     Try
@@ -447,8 +449,8 @@ Public Class ModireyatYadavariHa
                 fdrVazeyat.Document = doc
                 doc.Blocks.Add(para)
                 ' The first error ends the whole update. Statuses changed for earlier items in
-                ' this loop are not saved.
-                Return
+                ' this loop are not saved, and a -30 reply opens the Login dialog below.
+                Exit For
             End Try
         Next
         ' The file is saved only when every item got a positive reply.
@@ -516,7 +518,7 @@ Public Class ModireyatYadavariHa
                         ' A pinned mini calendar window, found by its type name, is refreshed so
                         ' that it drops the deleted reminder.
                         If My.Settings.PinMinCal Then
-                            Dim MinCal As New wMinCal
+                            Dim MinCal As wMinCal = Nothing
                             For Each DlgPanel_Window As Window In Application.Current.Windows
                                 If DlgPanel_Window.ToString.Contains("wMinCal") Then
                                     MinCal = DlgPanel_Window

@@ -168,11 +168,12 @@ Partial Public Class SabtBarnamehKari
 		If GooCal Then
 			Dim IDDasteh As Guid = Guid.NewGuid
 			Dim TarikhGooCal() As Date = Yadavari.MohasebehTarikhHayYadavariKamel
-			' This is the duration in minutes of each occurrence. Only the hour and minute are
-			' used, placed on today's date, so the start and end dates drop out. For example,
-			' 09:00 to 10:30 gives 90, and each calendar entry then ends 90 minutes after its own
-			' start. Math.Abs keeps the value positive.
-			Dim BazehZamany As Long = Math.Abs(DateDiff(DateInterval.Minute, New Date(Now.Year, Now.Month, Now.Day, TarikhShoro.Hour, TarikhShoro.Minute, 0), New Date(Now.Year, Now.Month, Now.Day, TarikhPayan.Hour, TarikhPayan.Minute, 0), FirstDayOfWeek.Saturday))
+			' This is the duration in minutes of each occurrence. Without repetition it runs from
+			' the start to the end, so 22:00 to 01:00 the next day gives 180. With repetition the
+			' end date only means "repeat until", so only the hour and minute are used, placed on
+			' today's date. For example, 09:00 to 10:30 gives 90, and each calendar entry then ends
+			' 90 minutes after its own start. Math.Abs keeps the value positive.
+			Dim BazehZamany As Long = If(Tekrar = 0, DateDiff(DateInterval.Minute, TarikhShoro, TarikhPayan), Math.Abs(DateDiff(DateInterval.Minute, New Date(Now.Year, Now.Month, Now.Day, TarikhShoro.Hour, TarikhShoro.Minute, 0), New Date(Now.Year, Now.Month, Now.Day, TarikhPayan.Hour, TarikhPayan.Minute, 0), FirstDayOfWeek.Saturday)))
 			ZakhirehDarGooCal(IDDasteh, Onvan, Matn, Makan, TarikhGooCal, BazehZamany, TamamRooz, ZamanYadavari)
 			My.Settings.NiazBeHamgamSaziGoogleCalendar = True
 			My.Settings.Save()
@@ -461,11 +462,11 @@ Partial Public Class SabtBarnamehKari
 		End If
 	End Sub
 	''' <summary>
-	''' Checked also fires when IsChecked is set in code, as in VirayeshYadavari. Click covers the
-	''' user unchecking the box. Unchecked has no handler, so the reset routines re-enable the time
-	''' combos themselves.
+	''' Checked and Unchecked also fire when IsChecked is set in code, as in VirayeshYadavari and the
+	''' reset routines, so a timed reminder loaded or a form reset after an all-day one gets the time
+	''' combos and the SMS panel back. Click covers the user clicking the box.
 	''' </summary>
-	Private Sub chTamamRooz_Checked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles chTamamRooz.Checked
+	Private Sub chTamamRooz_Checked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles chTamamRooz.Checked, chTamamRooz.Unchecked
 		cmbSaatShoro.IsEnabled = Not chTamamRooz.IsChecked
 		cmbDaghigheShoro.IsEnabled = Not chTamamRooz.IsChecked
 		cmbAMPMShoro.IsEnabled = Not chTamamRooz.IsChecked
@@ -549,7 +550,7 @@ Partial Public Class SabtBarnamehKari
 
 		Call ZakhirehPayam(txtOnvan.Text, txtMatn.Text, txtKoja.Text, chTamamRooz.IsChecked, TarikhShoro, TarikhPayan, cmbTekrar.SelectedIndex, cmbVazeyat.SelectedIndex, cmbYadavari.SelectedIndex, MobileNumber, chGooCal.IsChecked)
 		If My.Settings.PinMinCal Then
-			Dim mMinCal As New wMinCal
+			Dim mMinCal As wMinCal = Nothing
 			For Each mWin As Window In Application.Current.Windows
 				If mWin.ToString.Contains("wMinCal") Then mMinCal = DirectCast(mWin, wMinCal) : mMinCal.RefreshMinCal() : Exit For
 			Next
@@ -582,7 +583,7 @@ Partial Public Class SabtBarnamehKari
 				mHamahangSaziSMS.ShowDialog()
 			End If
 			If My.Settings.PinMinCal Then
-				Dim mMinCal As New wMinCal
+				Dim mMinCal As wMinCal = Nothing
 				For Each mWin As Window In Application.Current.Windows
 					If mWin.ToString.Contains("wMinCal") Then mMinCal = DirectCast(mWin, wMinCal) : mMinCal.RefreshMinCal() : Exit For
 				Next
