@@ -61,6 +61,12 @@ Public Class TaghvimSalaneh
     ''' </summary>
     Public SalEntekhaby As Integer = TaghvimShamsi.SalJary
 
+    ''' <summary>
+    ''' Set once the storyboard has the handler that builds the tiles. The storyboard runs again on
+    ''' every load and keeps that handler, so it is added only once.
+    ''' </summary>
+    Private MahHaDarEffect As Boolean
+
     Sub New()
         ' This call is required by the designer.
         InitializeComponent()
@@ -282,8 +288,12 @@ Public Class TaghvimSalaneh
     ''' </summary>
     Private Sub TaghvimSalaneh_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Dim MainGrid As Storyboard = DirectCast(FindResource("EffectPage"), Storyboard)
-        If MainGrid IsNot Nothing Then
+        If MainGrid IsNot Nothing AndAlso Not MahHaDarEffect Then
+            MahHaDarEffect = True
             AddHandler MainGrid.Completed, Sub()
+                                               ' The tiles and lines of an earlier load go, and
+                                               ' are built again with their click handlers.
+                                               grdMahHa.Children.Clear()
                                                tbSal.Text = SalEntekhaby
                                                If SalEntekhaby = TaghvimShamsi.SalJary Then
                                                    tbSal.Foreground = New SolidColorBrush(RangOnvanSalJary)
@@ -387,18 +397,19 @@ Public Class TaghvimSalaneh
 
     ''' <summary>
     ''' Scrolling down (negative Delta) moves to the next year, and scrolling up moves to the
-    ''' previous one. A Delta of exactly 1 does nothing, while 0 counts as down.
+    ''' previous one. A Delta of exactly 1 does nothing, while 0 counts as down. The command targets
+    ''' this control, so it runs wherever keyboard focus is.
     ''' </summary>
     Private Sub TaghvimSalaneh_MouseWheel(sender As Object, e As MouseWheelEventArgs) Handles Me.MouseWheel
         If e.Delta < 1 Then
-            SalBaad.Execute(Me, Nothing)
+            SalBaad.Execute(Nothing, Me)
         ElseIf e.Delta > 1 Then
-            SalGhabl.Execute(Me, Nothing)
+            SalGhabl.Execute(Nothing, Me)
         End If
     End Sub
     ''' <summary>
     ''' Detaches the click handlers added when the tiles were built. The tiles themselves stay in
-    ''' grdMahHa.
+    ''' grdMahHa until the storyboard of the next load rebuilds them.
     ''' </summary>
     Private Sub TaghvimSalaneh_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
         Dim i As Integer = 1
