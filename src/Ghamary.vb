@@ -70,6 +70,8 @@ Public Class Ghamary
             Catch ex As Exception
                 xmlTT = Nothing
             End Try
+        Else
+            xmlTT = Nothing
         End If
         _mDate = mDate
         If Not xmlTT Is Nothing Then
@@ -129,6 +131,8 @@ Public Class Ghamary
             Catch ex As Exception
                 xmlTT = Nothing
             End Try
+        Else
+            xmlTT = Nothing
         End If
 
 
@@ -177,6 +181,8 @@ Public Class Ghamary
             Catch ex As Exception
                 xmlTT = Nothing
             End Try
+        Else
+            xmlTT = Nothing
         End If
         _mDate = mDate
         If Not xmlTT Is Nothing Then

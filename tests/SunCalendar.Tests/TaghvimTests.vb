@@ -89,6 +89,10 @@ Public Class TaghvimTests
             ' A day outside every row falls back to HijriCalendar.
             Dim other As Date = DateConvertor.ShamsiToMiladi(1403, 1, 25)
             Assert.Equal(New HijriCalendar With {.HijriAdjustment = Global.SunCalendar.My.MySettings.Default.AdjustHijriDate}.GetDayOfMonth(other), g.GetDayOfMonth(other))
+            ' A year with no table falls back too, though 1403's table is still loaded.
+            Dim hc As New HijriCalendar With {.HijriAdjustment = Global.SunCalendar.My.MySettings.Default.AdjustHijriDate}
+            Dim later As Date = DateConvertor.ShamsiToMiladi(1404, 1, 13)
+            Assert.Equal({hc.GetYear(later), hc.GetMonth(later), hc.GetDayOfMonth(later)}, {g.GetYear(later), g.GetMonth(later), g.GetDayOfMonth(later)})
         Finally
             Environment.CurrentDirectory = old
             Directory.Delete(folder, True)
