@@ -367,9 +367,10 @@ Public Class Tanzimat
             cmbAdjustTarikhHijriQamary.Items.Clear()
 
             ' There are five choices, from two days before today to two days after. Combo index =
-            ' AdjustHijriDate + 2, so the entries map to adjustments -2 through +2.
+            ' AdjustHijriDate + 2, so the entries map to adjustments -2 through +2. Each entry is
+            ' itself an adjustment, so the saved one is not added to them.
             Dim HijriDate As New HijriCalendar
-            HijriDate.HijriAdjustment = My.Settings.AdjustHijriDate
+            HijriDate.HijriAdjustment = 0
 
             ' Weekday counted from Saturday gives 1..7, so NamRoozhayHafteh must start with
             ' Saturday. The Hijri month 1..12 minus 1 indexes NamMahHayHijri.
@@ -844,16 +845,16 @@ Public Class Tanzimat
 #End Region
 #Region "موذن"
     ''' <summary>
-    ''' With no saved sound, the first file is chosen and saved. Otherwise the saved name is
-    ''' reselected, and a name no longer in the folder leaves nothing selected. This also runs
-    ''' during loading, when GerftanTanzimat ticks the box.
+    ''' With no saved sound, the first file, if the folder holds any, is chosen and saved.
+    ''' Otherwise the saved name is reselected, and a name no longer in the folder leaves nothing
+    ''' selected. This also runs during loading, when GerftanTanzimat ticks the box.
     ''' </summary>
     Private Sub chMoazzen_Checked(sender As Object, e As RoutedEventArgs) Handles chMoazzen.Checked
 
         If My.Settings.Azan = "0" Then
 
             cmbMoazzen.SelectedIndex = 0
-            My.Settings.Azan = cmbMoazzen.SelectedItem.content
+            If cmbMoazzen.SelectedItem IsNot Nothing Then My.Settings.Azan = cmbMoazzen.SelectedItem.content
             My.Settings.Save()
         Else
 
@@ -901,7 +902,7 @@ Public Class Tanzimat
     End Sub
     Private Sub cmbMoazzen_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cmbMoazzen.SelectionChanged
 
-        My.Settings.Azan = cmbMoazzen.SelectedItem.content
+        If cmbMoazzen.SelectedItem IsNot Nothing Then My.Settings.Azan = cmbMoazzen.SelectedItem.content
         My.Settings.Save()
 
         If Not cmbMoazzen.SelectedIndex > -1 Then
@@ -1126,7 +1127,7 @@ Public Class Tanzimat
         If My.Settings.ZangHoshdarPanjrehPayam = "0" Then
 
             cmbZangHoshdar.SelectedIndex = 0
-            My.Settings.ZangHoshdarPanjrehPayam = cmbZangHoshdar.SelectedItem.content
+            If cmbZangHoshdar.SelectedItem IsNot Nothing Then My.Settings.ZangHoshdarPanjrehPayam = cmbZangHoshdar.SelectedItem.content
             My.Settings.Save()
         Else
 
@@ -1169,7 +1170,7 @@ Public Class Tanzimat
 
     Private Sub cmbZangHoshdar_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cmbZangHoshdar.SelectionChanged
 
-        My.Settings.ZangHoshdarPanjrehPayam = cmbZangHoshdar.SelectedItem.content
+        If cmbZangHoshdar.SelectedItem IsNot Nothing Then My.Settings.ZangHoshdarPanjrehPayam = cmbZangHoshdar.SelectedItem.content
         My.Settings.Save()
 
         If Not cmbZangHoshdar.SelectedIndex > -1 Then
