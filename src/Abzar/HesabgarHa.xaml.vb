@@ -420,6 +420,7 @@ Partial Public Class HesabgarHa
 
 
 end_function:
+        gh.Dispose()
         gh = Nothing
     End Function
 
@@ -460,8 +461,8 @@ end_function:
         ' Counting starts the day after d1, and the result is the date of the Ta-th non-excluded
         ' day. Example: d1 is a Wednesday, Ta is 2, and Thursday and Friday are excluded. Thursday
         ' and Friday are skipped, Saturday counts 1 and Sunday counts 2, so Sunday is returned.
-        ' With Ta = 0 the loop never runs and the default Date is returned.
-        Do Until Tedad = Ta
+        ' With Ta of 0 or less the loop never runs and the default Date is returned.
+        Do Until Tedad >= Ta
             Try
                 i += 1
                 TarikhJari = d1.AddDays(i)
@@ -520,7 +521,7 @@ nextcount:
 
         Try
             ' Comparing a Date with Nothing compares it with the default Date, which is what
-            ' MohasebehNRoozKari returns for Ta = 0 or on failure.
+            ' MohasebehNRoozKari returns for Ta of 0 or less or on failure.
             If RoozGhabl = Nothing Then
                 txtbNatijehRoozKari.Text = "-----"
             Else
@@ -540,10 +541,10 @@ nextcount:
 
     Private Sub btnHesabKonShiftKari_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnHesabKonShiftKari.Click
         If cmbShiftType.SelectedIndex = -1 Then Exit Sub
-        ' Shift and rest lengths of at least one day are required, so each cycle advances the
-        ' date.
-        If CDbl(txtTedadRoozDoorehShift.Text) < 1 Then Exit Sub
-        If CDbl(txtTedadRoozEsterahatDooreh.Text) < 1 Then Exit Sub
+        ' Shift and rest lengths of one to 255 days are required, so each cycle advances the
+        ' date and each length fits the Byte parameters below.
+        If Not IsNumeric(txtTedadRoozDoorehShift.Text) OrElse CDbl(txtTedadRoozDoorehShift.Text) < 1 OrElse CDbl(txtTedadRoozDoorehShift.Text) > Byte.MaxValue Then Exit Sub
+        If Not IsNumeric(txtTedadRoozEsterahatDooreh.Text) OrElse CDbl(txtTedadRoozEsterahatDooreh.Text) < 1 OrElse CDbl(txtTedadRoozEsterahatDooreh.Text) > Byte.MaxValue Then Exit Sub
 
         Dim RoozAz As Date = DateConvertor.ShamsiToMiladi( _
                                              Me.NegahDarandehShiftKariAz.SalEntekhaby, _
