@@ -49,7 +49,7 @@ Partial Public Class ModiryatShahrHa
             ' Any failure here, whether network, parse or a missing node, ends in the same
             ' connectivity message. Fields change only when status is OK, and only the first
             ' result is used. lat goes to Arz and lng to Tool.
-            Dim req As WebRequest = WebRequest.Create("http://maps.googleapis.com/maps/api/geocode/xml?address=" & Search & "&language=fa&sensor=false")
+            Dim req As WebRequest = WebRequest.Create("http://maps.googleapis.com/maps/api/geocode/xml?address=" & Uri.EscapeDataString(Search) & "&language=fa&sensor=false")
             Dim r As WebResponse = req.GetResponse()
             Dim str As Stream = r.GetResponseStream()
             Dim cDecoder As New StreamReader(str)
@@ -111,17 +111,17 @@ Partial Public Class ModiryatShahrHa
         If q.Count > 0 Then
             Try
 
-                ' A parse failure here is swallowed by the empty Catch, so nothing is saved and
-                ' the dialog stays open.
-                q(0).@Arz = Double.Parse(txtArz.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo)
-                q(0).@Tool = Double.Parse(txtTool.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo)
+                ' A parse or save failure is shown, nothing is saved and the dialog stays open.
+                ' The values are written with "." as the decimal point, as they are read.
+                q(0).@Arz = Double.Parse(txtArz.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo).ToString(Globalization.NumberFormatInfo.InvariantInfo)
+                q(0).@Tool = Double.Parse(txtTool.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo).ToString(Globalization.NumberFormatInfo.InvariantInfo)
                 q(0).@NamShahr = txtNamShahr.Text
                 Doc.Save(FileManKojast & "\OwghatSharee\ToolVaArzShahrha.xml")
                 Doc = Nothing
                 q = Nothing
                 Me.DialogResult = True
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
         Doc = Nothing

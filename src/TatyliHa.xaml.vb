@@ -175,7 +175,7 @@ Public Class TatyliHa
             Dim g = dt.Find(Function(t) t.Mah = inew.Mah AndAlso t.NoveTaghvim = inew.NoveTaghvim AndAlso t.Rooz = inew.Rooz)
             If g Is Nothing Then
                 Try
-                    isAdded = My.Settings.TarikhTatyliShamsi.Contains(String.Format("{0}/{1}", cmbRooz.Text, f.ToList.IndexOf(cmbMah.Text) + 1))
+                    isAdded = My.Settings.TarikhTatyliShamsi IsNot Nothing AndAlso My.Settings.TarikhTatyliShamsi.Contains(String.Format("{0}/{1}", cmbRooz.Text, f.ToList.IndexOf(cmbMah.Text) + 1))
                     If isAdded = False Then
                         If IsNothing(My.Settings.TarikhTatyliShamsi) Then
                             My.Settings.TarikhTatyliShamsi = New System.Collections.Specialized.StringCollection
@@ -195,7 +195,7 @@ Public Class TatyliHa
             Dim g = dt.Find(Function(t) t.Mah = inew.Mah AndAlso t.NoveTaghvim = inew.NoveTaghvim AndAlso t.Rooz = inew.Rooz)
             If g Is Nothing Then
                 Try
-                    isAdded = My.Settings.TarikhTatyliHijri.Contains(String.Format("{0}/{1}", cmbRooz.Text, f.ToList.IndexOf(cmbMah.Text) + 1))
+                    isAdded = My.Settings.TarikhTatyliHijri IsNot Nothing AndAlso My.Settings.TarikhTatyliHijri.Contains(String.Format("{0}/{1}", cmbRooz.Text, f.ToList.IndexOf(cmbMah.Text) + 1))
                     If isAdded = False Then
                         If IsNothing(My.Settings.TarikhTatyliHijri) Then
                             My.Settings.TarikhTatyliHijri = New System.Collections.Specialized.StringCollection
@@ -215,7 +215,7 @@ Public Class TatyliHa
             Dim g = dt.Find(Function(t) t.Mah = inew.Mah AndAlso t.NoveTaghvim = inew.NoveTaghvim AndAlso t.Rooz = inew.Rooz)
             If g Is Nothing Then
                 Try
-                    isAdded = My.Settings.TarikhTatyliMiladi.Contains(String.Format("{0}/{1}", cmbRooz.Text, f.ToList.IndexOf(cmbMah.Text) + 1))
+                    isAdded = My.Settings.TarikhTatyliMiladi IsNot Nothing AndAlso My.Settings.TarikhTatyliMiladi.Contains(String.Format("{0}/{1}", cmbRooz.Text, f.ToList.IndexOf(cmbMah.Text) + 1))
                     If isAdded = False Then
                         If IsNothing(My.Settings.TarikhTatyliMiladi) Then
                             My.Settings.TarikhTatyliMiladi = New System.Collections.Specialized.StringCollection
