@@ -792,7 +792,7 @@ Namespace My
             End Property
 
             ''' <summary>
-            ''' Per-thread table of window types whose construction has started through this class.
+            ''' Per-thread table of window types whose construction is under way through this class.
             ''' Because the field is ThreadStatic, each thread sees its own table, starting as
             ''' Nothing, so a window type being built on one thread never blocks another thread.
             ''' </summary>
@@ -822,12 +822,18 @@ Namespace My
                         s_WindowBeingCreated = New Global.System.Collections.Hashtable
                     End If
                     ' The type is recorded before the constructor runs so that the check above can
-                    ' see re-entry from inside that constructor. Hashtable.Add throws on a
-                    ' duplicate key, but the ContainsKey test above has already ruled that out.
+                    ' see re-entry from inside that constructor, and removed once it ends, so a
+                    ' later creation of that type on this thread builds a fresh window.
+                    ' Hashtable.Add throws on a duplicate key, but the ContainsKey test above has
+                    ' already ruled that out.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
                     ' The new window is returned without being shown; showing it is left to the
                     ' caller.
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 End If
 
                 ' The cached window is returned even if it has been closed, because no window
