@@ -274,9 +274,10 @@ Public Class MainWindow
         If a.ShowDialog = True Then
             My.Settings.NiazBeHamgamSazi = False
             My.Settings.Save()
-            HamahangSazi.IsChecked = False
             HamahangSazi.Visibility = Visibility.Collapsed
         End If
+        ' Unchecked whatever the result, so a later click raises Checked and reopens the dialog.
+        HamahangSazi.IsChecked = False
 
     End Sub
 
