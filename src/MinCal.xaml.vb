@@ -622,11 +622,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
         ' Day-page navigation stays between 1300/1 and 1499/12; at a bound it returns without
         ' rebuilding.
         If SalEntekhaby = 1300 And MahEntekhaby = 1 Then
-            btnGhably.IsEnabled = False
+            btnBaady.IsEnabled = False
             Return
         Else
             If SalEntekhaby < 1300 Then
-                btnGhably.IsEnabled = False
+                btnBaady.IsEnabled = False
                 Return
             Else
                 btnGhably.IsEnabled = True
@@ -644,11 +644,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
 
     Private Sub BoroBeMahBaady(Optional ByVal r As Byte = 1)
         If SalEntekhaby = 1499 And MahEntekhaby = 12 Then
-            btnBaady.IsEnabled = False
+            btnGhably.IsEnabled = False
             Return
         Else
             If SalEntekhaby > 1499 Then
-                btnBaady.IsEnabled = False
+                btnGhably.IsEnabled = False
                 Return
             Else
                 btnGhably.IsEnabled = True
@@ -875,11 +875,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
     Private Sub BoroBeMahHaBaad(ByVal m As Byte)
         ' On the month page, forward moves stop at year 1499 and backward moves at year 1300.
         If SalEntekhaby = 1499 Then
-            btnBaady.IsEnabled = False
+            btnGhably.IsEnabled = False
             Return
         Else
             If SalEntekhaby > 1499 Then
-                btnBaady.IsEnabled = False
+                btnGhably.IsEnabled = False
                 Return
             Else
                 btnGhably.IsEnabled = True
@@ -892,11 +892,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
 
     Private Sub BorobeMahHaQabl(ByVal m As Byte)
         If SalEntekhaby = 1300 Then
-            btnGhably.IsEnabled = False
+            btnBaady.IsEnabled = False
             Return
         Else
             If SalEntekhaby < 1300 Then
-                btnGhably.IsEnabled = False
+                btnBaady.IsEnabled = False
                 Return
             Else
                 btnGhably.IsEnabled = True
