@@ -26,10 +26,11 @@ Partial Public Class Darbareh
 
         Try
             ' Close only frees this handle; the updater keeps running. If updater.exe is missing
-            ' or fails to start, the exception is swallowed and nothing is shown.
+            ' or fails to start, the user is told why.
             Dim myProcess As Process = Process.Start(updaterModulePath, "/checknow")
             myProcess.Close()
         Catch ex As Exception
+            MessageBox.Show("برنامه بروز رسانی اجرا نشد ." & vbCr & ex.Message, "توجه", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading)
         End Try
     End Sub
 
@@ -52,6 +53,7 @@ Partial Public Class Darbareh
             Dim myProcess As Process = Process.Start(updaterModulePath, "/configure")
             myProcess.Close()
         Catch ex As Exception
+            MessageBox.Show("برنامه بروز رسانی اجرا نشد ." & vbCr & ex.Message, "توجه", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading)
         End Try
     End Sub
 
