@@ -403,7 +403,7 @@ Public Class TaskTray
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "مهران"), New XAttribute("Tool", "46.1"), New XAttribute("Arz", "33.07")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "مهریز"), New XAttribute("Tool", "54.28"), New XAttribute("Arz", "31.35")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میاندره"), New XAttribute("Tool", "53.39"), New XAttribute("Arz", "35.37")),
-                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میاندوآب"), New XAttribute("Tool", "35.3"), New XAttribute("Arz", "35.37")),
+                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میاندوآب"), New XAttribute("Tool", "46.1"), New XAttribute("Arz", "36.97")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میانه"), New XAttribute("Tool", "47.4"), New XAttribute("Arz", "37.3")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "محمدآباد"), New XAttribute("Tool", "59.05"), New XAttribute("Arz", "37.52")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "ندوشان"), New XAttribute("Tool", "53.35"), New XAttribute("Arz", "32.02")),
@@ -424,7 +424,7 @@ Public Class TaskTray
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "هویزه"), New XAttribute("Tool", "48.04"), New XAttribute("Arz", "31.27")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "یاسوج"), New XAttribute("Tool", "51.59"), New XAttribute("Arz", "30.67")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "یزد"), New XAttribute("Tool", "54.35"), New XAttribute("Arz", "31.89")),
-                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "شاهرود"), New XAttribute("Tool", "58.54"), New XAttribute("Arz", "25.36")),
+                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "شاهرود"), New XAttribute("Tool", "54.97"), New XAttribute("Arz", "36.42")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "گناباد"), New XAttribute("Tool", "58.4"), New XAttribute("Arz", "34.21"))
                 )))
 
