@@ -86,7 +86,7 @@ Public Class TaskTray
         NamyeshOwghatSharee()
 
         If My.Settings.PinMinCal = True Then
-            Dim miNam As New wMinCal
+            Dim miNam As wMinCal = Nothing
             For Each v As Window In System.Windows.Application.Current.Windows
                 If v.ToString().Contains("wMinCal") Then
                     miNam = CType(v, wMinCal)
@@ -108,7 +108,7 @@ Public Class TaskTray
             Case PowerModes.Resume
                 'در صورت بازگشت از حالت صبر سیستم
                 If My.Settings.PinMinCal = True Then
-                    Dim miNam As New wMinCal
+                    Dim miNam As wMinCal = Nothing
                     For Each v As Window In System.Windows.Application.Current.Windows
                         If v.ToString().Contains("wMinCal") Then
                             miNam = CType(v, wMinCal)
@@ -619,8 +619,8 @@ Public Class TaskTray
         Try
             If e.Button = MouseButtons.Left Then
 
-                ' If no wMinCal is open, the instance constructed here is the one shown.
-                Dim miNam As New wMinCal
+                ' If no wMinCal is open, one is constructed and wired here and then shown.
+                Dim miNam As wMinCal = Nothing
 
 
                 For Each v As Window In System.Windows.Application.Current.Windows
@@ -630,8 +630,11 @@ Public Class TaskTray
                     End If
                 Next v
 
-                AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-                AddHandler miNam.Closed, AddressOf Me.Window_Closed
+                If miNam Is Nothing Then
+                    miNam = New wMinCal
+                    AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                    AddHandler miNam.Closed, AddressOf Me.Window_Closed
+                End If
                 miNam.Show()
                 miNam.Activate()
             End If
@@ -719,9 +722,7 @@ Public Class TaskTray
     Private Sub NamyeshMainWindow(uri As String)
         AzHafezehKharejKon = False
 
-        Dim mainwn As New MainWindow
-
-        AddHandler mainwn.Closed, AddressOf Me.Window_Closed
+        Dim mainwn As MainWindow = Nothing
 
         ' When a MainWindow is already open it is reused, and navigation replaces its page.
         For Each v As Window In System.Windows.Application.Current.Windows
@@ -730,6 +731,10 @@ Public Class TaskTray
                 Exit For
             End If
         Next
+        If mainwn Is Nothing Then
+            mainwn = New MainWindow
+            AddHandler mainwn.Closed, AddressOf Me.Window_Closed
+        End If
 
         mainwn.Show()
         mainwn._mainFrame.Navigate(New Uri(uri, System.UriKind.Relative))
@@ -776,7 +781,7 @@ Public Class TaskTray
 
         ' This restores the pinned mini calendar that was not opened while the book window was up.
         If My.Settings.PinMinCal = True Then
-            Dim miNam As New wMinCal
+            Dim miNam As wMinCal = Nothing
             For Each v As Window In System.Windows.Application.Current.Windows
                 If v.ToString().Contains("wMinCal") Then
                     miNam = CType(v, wMinCal)
@@ -784,8 +789,11 @@ Public Class TaskTray
                 End If
             Next
 
-            AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-            AddHandler miNam.Closed, AddressOf Me.Window_Closed
+            If miNam Is Nothing Then
+                miNam = New wMinCal
+                AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                AddHandler miNam.Closed, AddressOf Me.Window_Closed
+            End If
             miNam.Show()
 
         End If
@@ -817,7 +825,7 @@ Public Class TaskTray
         If (Now.Hour = 0 AndAlso Now.Minute = 0) Or (Now.Hour = 0 AndAlso Now.Minute = 1) Then
 
             If My.Settings.PinMinCal = True Then
-                Dim miNam As New wMinCal
+                Dim miNam As wMinCal = Nothing
                 For Each v As Window In System.Windows.Application.Current.Windows
                     If v.ToString().Contains("wMinCal") Then
                         miNam = CType(v, wMinCal)
@@ -946,18 +954,20 @@ Public Class TaskTray
 
                 'یافتن پنجره پیام ها در صورت وجود
                 If TedadPayamhaMonaghezezat > 0 Then
-                    Dim PayamHa As New Payam
+                    Dim PayamHa As Payam = Nothing
                     For Each v As Window In System.Windows.Application.Current.Windows
                         ' An open reminder window is reused only when its Name is "Payam" and its
-                        ' Tag is "Hast". Otherwise the freshly constructed window is filled and
-                        ' shown.
+                        ' Tag is "Hast". Otherwise a new window is constructed, filled and shown.
                         If v.Name = "Payam" AndAlso v.Tag = "Hast" Then
                             PayamHa = CType(v, Payam)
                             Exit For
                         End If
                     Next
 
-                    AddHandler PayamHa.Closed, AddressOf Me.Window_Closed
+                    If PayamHa Is Nothing Then
+                        PayamHa = New Payam
+                        AddHandler PayamHa.Closed, AddressOf Me.Window_Closed
+                    End If
                     For Each elm In PayamhaFehrestEntezar
                         PayamHa.AfzoodanPayam(elm.Attribute("IDYadavari").Value)
                     Next

@@ -179,13 +179,14 @@ Public Class wMinCal
     Private Sub myMinCal_RoozDBClickShod(ByVal s As Integer, ByVal m As Byte, ByVal r As Byte) Handles myMinCal.RoozDBClickShod
 
         ' A fresh MainWindow is used only when no open one is found.
-        Dim mMainWindow As New MainWindow
+        Dim mMainWindow As MainWindow = Nothing
         For Each mWindow As System.Windows.Window In Application.Current.Windows
             If mWindow.ToString.Contains("MainWindow") Then
                 mMainWindow = CType(mWindow, MainWindow)
                 Exit For
             End If
         Next
+        If mMainWindow Is Nothing Then mMainWindow = New MainWindow
         mMainWindow.Show()
         ' If the frame has no content yet, ToString throws and the catch navigates instead.
         Try
