@@ -934,8 +934,9 @@ Public Class TaskTray
         Dim PayamhaFehrestEntezar As IEnumerable(Of XElement)
 
         ' Each pass reloads the file. The FormatException branch converts the old-style times and
-        ' then uses Continue While, so the whole query runs again on the rewritten file. Exit
-        ' While is reached only after a pass that throws no FormatException.
+        ' then uses Continue While, so the whole query runs again on the rewritten file. The loop
+        ' ends after a pass that throws no FormatException, or in that branch when no time has a
+        ' marker to convert.
         While True
             xmlDocTempFehrestEntezar = XDocument.Load(FileManKojast & "\" & "Yadavariha\FehrestEntezar.xml")
 
@@ -1010,6 +1011,10 @@ Public Class TaskTray
 
                 PayamhaFehrestEntezar = From elm In xmlDocTempFehrestEntezar.Descendants("{http://tempuri.org/FehrestEntezar.xsd}ItemEntezar")
                                         Where elm.Attribute("ZamanYadavari").Value.ToString().Contains("ب.ظ") Or elm.Attribute("ZamanYadavari").Value.ToString().Contains("ق.ظ")
+
+                ' A time that fails to parse and has no marker to convert would fail the same way
+                ' on every pass, so the loop ends here instead of running again.
+                If PayamhaFehrestEntezar.Count = 0 Then Exit While
 
                 For Each elm In PayamhaFehrestEntezar
                     Dim zamaN As String = elm.Attribute("ZamanYadavari").Value.ToString()
