@@ -1259,6 +1259,10 @@ Public Class TaskTray
     ''' The texts are rebuilt each time the submenu opens, so they show the current date.
     ''' </summary>
     Private Sub BeforePopupToolStripMenuItem_Click(s As Object, e As EventArgs)
+        ' The handlers added below on the last opening are taken off first, so each item has one.
+        For Each t As ToolStripItem In TarikhToClipboardToolStripMenuItem.DropDownItems
+            RemoveHandler t.Click, AddressOf mnutClipboard_Click
+        Next
         ' Mid from position 3 keeps the last two digits of a four-digit year.
         t1ToolStripMenuItem.Text = String.Format("{0}/{1}/{2}", Shamsi.GetDayOfMonth(Now), Shamsi.GetMonth(Now), Mid(Shamsi.GetYear(Now).ToString(), 3))
         AddHandler t1ToolStripMenuItem.Click, AddressOf mnutClipboard_Click
