@@ -86,7 +86,7 @@ Public Class TaskTray
         NamyeshOwghatSharee()
 
         If My.Settings.PinMinCal = True Then
-            Dim miNam As New wMinCal
+            Dim miNam As wMinCal = Nothing
             For Each v As Window In System.Windows.Application.Current.Windows
                 If v.ToString().Contains("wMinCal") Then
                     miNam = CType(v, wMinCal)
@@ -108,7 +108,7 @@ Public Class TaskTray
             Case PowerModes.Resume
                 'در صورت بازگشت از حالت صبر سیستم
                 If My.Settings.PinMinCal = True Then
-                    Dim miNam As New wMinCal
+                    Dim miNam As wMinCal = Nothing
                     For Each v As Window In System.Windows.Application.Current.Windows
                         If v.ToString().Contains("wMinCal") Then
                             miNam = CType(v, wMinCal)
@@ -403,7 +403,7 @@ Public Class TaskTray
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "مهران"), New XAttribute("Tool", "46.1"), New XAttribute("Arz", "33.07")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "مهریز"), New XAttribute("Tool", "54.28"), New XAttribute("Arz", "31.35")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میاندره"), New XAttribute("Tool", "53.39"), New XAttribute("Arz", "35.37")),
-                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میاندوآب"), New XAttribute("Tool", "35.3"), New XAttribute("Arz", "35.37")),
+                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میاندوآب"), New XAttribute("Tool", "46.1"), New XAttribute("Arz", "36.97")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "میانه"), New XAttribute("Tool", "47.4"), New XAttribute("Arz", "37.3")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "محمدآباد"), New XAttribute("Tool", "59.05"), New XAttribute("Arz", "37.52")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "ندوشان"), New XAttribute("Tool", "53.35"), New XAttribute("Arz", "32.02")),
@@ -424,7 +424,7 @@ Public Class TaskTray
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "هویزه"), New XAttribute("Tool", "48.04"), New XAttribute("Arz", "31.27")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "یاسوج"), New XAttribute("Tool", "51.59"), New XAttribute("Arz", "30.67")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "یزد"), New XAttribute("Tool", "54.35"), New XAttribute("Arz", "31.89")),
-                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "شاهرود"), New XAttribute("Tool", "58.54"), New XAttribute("Arz", "25.36")),
+                New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "شاهرود"), New XAttribute("Tool", "54.97"), New XAttribute("Arz", "36.42")),
                 New XElement(NamespaceVar + "Item", New XAttribute("NamShahr", "گناباد"), New XAttribute("Tool", "58.4"), New XAttribute("Arz", "34.21"))
                 )))
 
@@ -619,8 +619,8 @@ Public Class TaskTray
         Try
             If e.Button = MouseButtons.Left Then
 
-                ' If no wMinCal is open, the instance constructed here is the one shown.
-                Dim miNam As New wMinCal
+                ' If no wMinCal is open, one is constructed and wired here and then shown.
+                Dim miNam As wMinCal = Nothing
 
 
                 For Each v As Window In System.Windows.Application.Current.Windows
@@ -630,8 +630,11 @@ Public Class TaskTray
                     End If
                 Next v
 
-                AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-                AddHandler miNam.Closed, AddressOf Me.Window_Closed
+                If miNam Is Nothing Then
+                    miNam = New wMinCal
+                    AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                    AddHandler miNam.Closed, AddressOf Me.Window_Closed
+                End If
                 miNam.Show()
                 miNam.Activate()
             End If
@@ -719,9 +722,7 @@ Public Class TaskTray
     Private Sub NamyeshMainWindow(uri As String)
         AzHafezehKharejKon = False
 
-        Dim mainwn As New MainWindow
-
-        AddHandler mainwn.Closed, AddressOf Me.Window_Closed
+        Dim mainwn As MainWindow = Nothing
 
         ' When a MainWindow is already open it is reused, and navigation replaces its page.
         For Each v As Window In System.Windows.Application.Current.Windows
@@ -730,6 +731,10 @@ Public Class TaskTray
                 Exit For
             End If
         Next
+        If mainwn Is Nothing Then
+            mainwn = New MainWindow
+            AddHandler mainwn.Closed, AddressOf Me.Window_Closed
+        End If
 
         mainwn.Show()
         mainwn._mainFrame.Navigate(New Uri(uri, System.UriKind.Relative))
@@ -776,7 +781,7 @@ Public Class TaskTray
 
         ' This restores the pinned mini calendar that was not opened while the book window was up.
         If My.Settings.PinMinCal = True Then
-            Dim miNam As New wMinCal
+            Dim miNam As wMinCal = Nothing
             For Each v As Window In System.Windows.Application.Current.Windows
                 If v.ToString().Contains("wMinCal") Then
                     miNam = CType(v, wMinCal)
@@ -784,8 +789,11 @@ Public Class TaskTray
                 End If
             Next
 
-            AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-            AddHandler miNam.Closed, AddressOf Me.Window_Closed
+            If miNam Is Nothing Then
+                miNam = New wMinCal
+                AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                AddHandler miNam.Closed, AddressOf Me.Window_Closed
+            End If
             miNam.Show()
 
         End If
@@ -817,7 +825,7 @@ Public Class TaskTray
         If (Now.Hour = 0 AndAlso Now.Minute = 0) Or (Now.Hour = 0 AndAlso Now.Minute = 1) Then
 
             If My.Settings.PinMinCal = True Then
-                Dim miNam As New wMinCal
+                Dim miNam As wMinCal = Nothing
                 For Each v As Window In System.Windows.Application.Current.Windows
                     If v.ToString().Contains("wMinCal") Then
                         miNam = CType(v, wMinCal)
@@ -856,8 +864,8 @@ Public Class TaskTray
                 ' list.
                 KAmadeh = SubVaFuncEshteraky.RandomSelect(1, My.Settings.KetabHayEntekhaby.Count)
 
-                ' The path is relative to the current directory, not FileManKojast.
-                Dim xmlDocTempKetab As XDocument = XDocument.Load(".\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KAmadeh - 1) & ".xml")
+                ' The path is in the program's folder, not FileManKojast.
+                Dim xmlDocTempKetab As XDocument = XDocument.Load(System.Windows.Forms.Application.StartupPath & "\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KAmadeh - 1) & ".xml")
 
                 Dim matn = From elm In xmlDocTempKetab.Descendants("{http://tempuri.org/Ketab.xsd}Item") Select m = elm.@Matn
 
@@ -926,8 +934,9 @@ Public Class TaskTray
         Dim PayamhaFehrestEntezar As IEnumerable(Of XElement)
 
         ' Each pass reloads the file. The FormatException branch converts the old-style times and
-        ' then uses Continue While, so the whole query runs again on the rewritten file. Exit
-        ' While is reached only after a pass that throws no FormatException.
+        ' then uses Continue While, so the whole query runs again on the rewritten file. The loop
+        ' ends after a pass that throws no FormatException, or in that branch when no time has a
+        ' marker to convert.
         While True
             xmlDocTempFehrestEntezar = XDocument.Load(FileManKojast & "\" & "Yadavariha\FehrestEntezar.xml")
 
@@ -946,18 +955,20 @@ Public Class TaskTray
 
                 'یافتن پنجره پیام ها در صورت وجود
                 If TedadPayamhaMonaghezezat > 0 Then
-                    Dim PayamHa As New Payam
+                    Dim PayamHa As Payam = Nothing
                     For Each v As Window In System.Windows.Application.Current.Windows
                         ' An open reminder window is reused only when its Name is "Payam" and its
-                        ' Tag is "Hast". Otherwise the freshly constructed window is filled and
-                        ' shown.
+                        ' Tag is "Hast". Otherwise a new window is constructed, filled and shown.
                         If v.Name = "Payam" AndAlso v.Tag = "Hast" Then
                             PayamHa = CType(v, Payam)
                             Exit For
                         End If
                     Next
 
-                    AddHandler PayamHa.Closed, AddressOf Me.Window_Closed
+                    If PayamHa Is Nothing Then
+                        PayamHa = New Payam
+                        AddHandler PayamHa.Closed, AddressOf Me.Window_Closed
+                    End If
                     For Each elm In PayamhaFehrestEntezar
                         PayamHa.AfzoodanPayam(elm.Attribute("IDYadavari").Value)
                     Next
@@ -1000,6 +1011,10 @@ Public Class TaskTray
 
                 PayamhaFehrestEntezar = From elm In xmlDocTempFehrestEntezar.Descendants("{http://tempuri.org/FehrestEntezar.xsd}ItemEntezar")
                                         Where elm.Attribute("ZamanYadavari").Value.ToString().Contains("ب.ظ") Or elm.Attribute("ZamanYadavari").Value.ToString().Contains("ق.ظ")
+
+                ' A time that fails to parse and has no marker to convert would fail the same way
+                ' on every pass, so the loop ends here instead of running again.
+                If PayamhaFehrestEntezar.Count = 0 Then Exit While
 
                 For Each elm In PayamhaFehrestEntezar
                     Dim zamaN As String = elm.Attribute("ZamanYadavari").Value.ToString()
@@ -1244,6 +1259,10 @@ Public Class TaskTray
     ''' The texts are rebuilt each time the submenu opens, so they show the current date.
     ''' </summary>
     Private Sub BeforePopupToolStripMenuItem_Click(s As Object, e As EventArgs)
+        ' The handlers added below on the last opening are taken off first, so each item has one.
+        For Each t As ToolStripItem In TarikhToClipboardToolStripMenuItem.DropDownItems
+            RemoveHandler t.Click, AddressOf mnutClipboard_Click
+        Next
         ' Mid from position 3 keeps the last two digits of a four-digit year.
         t1ToolStripMenuItem.Text = String.Format("{0}/{1}/{2}", Shamsi.GetDayOfMonth(Now), Shamsi.GetMonth(Now), Mid(Shamsi.GetYear(Now).ToString(), 3))
         AddHandler t1ToolStripMenuItem.Click, AddressOf mnutClipboard_Click

@@ -62,9 +62,8 @@ Public Class wMinCal
         Dim mGhamary As New Ghamary
         Dim mStringCollection As New Specialized.StringCollection
         For Each mRokhdadh As String In My.Settings.RokhdadhyEntekhaby
-            ' The path is relative, so it resolves against the current directory rather than the
-            ' executable's folder.
-            mRokhdadha = XDocument.Load(".\Rokhdadha\" & mRokhdadh & ".xml")
+            ' The path is in the executable's folder, whatever the current directory is.
+            mRokhdadha = XDocument.Load(System.Windows.Forms.Application.StartupPath & "\Rokhdadha\" & mRokhdadh & ".xml")
             m_mah = TaghvimShamsi.Shamsi.GetMonth(mDate)
             m_rooz = TaghvimShamsi.Shamsi.GetDayOfMonth(mDate)
 
@@ -179,13 +178,14 @@ Public Class wMinCal
     Private Sub myMinCal_RoozDBClickShod(ByVal s As Integer, ByVal m As Byte, ByVal r As Byte) Handles myMinCal.RoozDBClickShod
 
         ' A fresh MainWindow is used only when no open one is found.
-        Dim mMainWindow As New MainWindow
+        Dim mMainWindow As MainWindow = Nothing
         For Each mWindow As System.Windows.Window In Application.Current.Windows
             If mWindow.ToString.Contains("MainWindow") Then
                 mMainWindow = CType(mWindow, MainWindow)
                 Exit For
             End If
         Next
+        If mMainWindow Is Nothing Then mMainWindow = New MainWindow
         mMainWindow.Show()
         ' If the frame has no content yet, ToString throws and the catch navigates instead.
         Try
