@@ -11,6 +11,9 @@ Partial Public Class Application
 
     'Single instance Application restriction.
     Private Sub Application_Startup(ByVal sender As Object, ByVal e As System.Windows.StartupEventArgs) Handles Me.Startup
+        ' The data folders (.\Rokhdadha, .\KetabKhaneh, .\Azan, ...) are read relative to the working
+        ' folder, so it is set to the program's own folder whatever shortcut started it.
+        Environment.CurrentDirectory = System.Windows.Forms.Application.StartupPath
         Dim p As Process
         p = Process.GetCurrentProcess
         ' The count includes this process, so above one means another process with the same name
