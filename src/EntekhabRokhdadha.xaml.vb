@@ -16,9 +16,9 @@ Public Class EntekhabRokhdadHa
     End Sub
 
     Private Sub AmadehSazi()
-        ' The Rokhdadha folder beside the program is read, whatever the working directory, and
-        ' subfolders are not searched.
-        Dim fa As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "Rokhdadha"), FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+        ' This relative path resolves against the working folder, which the start sets to the
+        ' program's folder, and subfolders are not searched.
+        Dim fa As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(".\Rokhdadha\", FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
         If fa Is Nothing Or fa.Count < 1 Then
             dt.Clear()
         Else

@@ -864,8 +864,8 @@ Public Class TaskTray
                 ' list.
                 KAmadeh = SubVaFuncEshteraky.RandomSelect(1, My.Settings.KetabHayEntekhaby.Count)
 
-                ' The path is in the program's folder, not FileManKojast.
-                Dim xmlDocTempKetab As XDocument = XDocument.Load(System.Windows.Forms.Application.StartupPath & "\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KAmadeh - 1) & ".xml")
+                ' The path is relative to the working folder (the program's folder), not FileManKojast.
+                Dim xmlDocTempKetab As XDocument = XDocument.Load(".\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KAmadeh - 1) & ".xml")
 
                 Dim matn = From elm In xmlDocTempKetab.Descendants("{http://tempuri.org/Ketab.xsd}Item") Select m = elm.@Matn
 

@@ -62,8 +62,8 @@ Public Class wMinCal
         Dim mGhamary As New Ghamary
         Dim mStringCollection As New Specialized.StringCollection
         For Each mRokhdadh As String In My.Settings.RokhdadhyEntekhaby
-            ' The path is in the executable's folder, whatever the current directory is.
-            mRokhdadha = XDocument.Load(System.Windows.Forms.Application.StartupPath & "\Rokhdadha\" & mRokhdadh & ".xml")
+            ' The path is relative to the working folder, which the start sets to the program's folder.
+            mRokhdadha = XDocument.Load(".\Rokhdadha\" & mRokhdadh & ".xml")
             m_mah = TaghvimShamsi.Shamsi.GetMonth(mDate)
             m_rooz = TaghvimShamsi.Shamsi.GetDayOfMonth(mDate)
 
