@@ -32,7 +32,7 @@ Public Class Ghamary
         Try
             ' Any load failure leaves xmlTT Nothing, which sends every getter to HijriCalendar.
             ' The path is relative to the current directory.
-            xmlTT = XDocument.Load(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml")
+            xmlTT = XDocument.Load(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml")
         Catch ex As Exception
             xmlTT = Nothing
         End Try
@@ -64,9 +64,9 @@ Public Class Ghamary
 
         ' Stores the date as well, so later parameterless calls use it.
         _mDate = mDate
-        If My.Computer.FileSystem.FileExists(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml") Then
+        If My.Computer.FileSystem.FileExists(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml") Then
             Try
-                xmlTT = XDocument.Load(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml")
+                xmlTT = XDocument.Load(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml")
             Catch ex As Exception
                 xmlTT = Nothing
             End Try
@@ -125,9 +125,9 @@ Public Class Ghamary
 
     Public Function GetDayOfMonth(ByVal mDate As Date) As Integer
         _mDate = mDate
-        If My.Computer.FileSystem.FileExists(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml") Then
+        If My.Computer.FileSystem.FileExists(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml") Then
             Try
-                xmlTT = XDocument.Load(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml")
+                xmlTT = XDocument.Load(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml")
             Catch ex As Exception
                 xmlTT = Nothing
             End Try
@@ -175,9 +175,9 @@ Public Class Ghamary
 
     Public Function GetYear(ByVal mDate As Date) As Integer
 
-        If My.Computer.FileSystem.FileExists(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml") Then
+        If My.Computer.FileSystem.FileExists(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml") Then
             Try
-                xmlTT = XDocument.Load(".\TaghvimTatbighy\" & CStr(String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate))) & ".xml")
+                xmlTT = XDocument.Load(".\TaghvimTatbighy\" & String.Format("{0}{1}", "TaghvimTatbighy", Shamsi.GetYear(mDate)) & ".xml")
             Catch ex As Exception
                 xmlTT = Nothing
             End Try
