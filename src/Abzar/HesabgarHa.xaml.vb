@@ -683,8 +683,7 @@ out:
                   </FlowDocument>
         ' The literal is serialized and parsed again with XamlReader, which turns the markup into
         ' a live FlowDocument.
-        Dim s As String = gen.ToString
-        Dim doc As FlowDocument = CType(XamlReader.Load(New XmlTextReader(New System.IO.StringReader(s))), FlowDocument)
+        Dim doc As FlowDocument = CType(XamlReader.Load(New XmlTextReader(New System.IO.StringReader(gen.ToString))), FlowDocument)
         ' The family name is resolved relative to the application's Fonts folder pack URI.
         doc.FontFamily = New System.Windows.Media.FontFamily(New Uri("pack://application:,,,/Fonts/"), "./#Segoe UI")
         ' A column as wide as the page allows keeps the table in one column instead of being split

@@ -17,7 +17,7 @@ Partial Public Class Owghat
 
         ' Add any initialization after the InitializeComponent() call.
 
-        For SalTemp As Integer = 1300 To 1499
+        For SalTemp As Integer = KaranPaeinSalShamsi To KaranBalaSalShamsi
             lstSalHa.Items.Add(SalTemp)
 
             ' The current year is preselected only when it falls within 1300 to 1499; otherwise
@@ -465,10 +465,9 @@ Partial Public Class Owghat
                                          </FlowDocument>
 
         Dim f As FlowDocument
-        Dim SSS As String = elFlowDocument.ToString
         ' The XML literal is serialised to text and read back by XamlReader to get a live
         ' FlowDocument. This only works while every element is in the WPF presentation namespace.
-        f = XamlReader.Load(New XmlTextReader(New StringReader(SSS)))
+        f = XamlReader.Load(New XmlTextReader(New StringReader(elFlowDocument.ToString)))
 
         f.FontFamily = New System.Windows.Media.FontFamily(New Uri("pack://application:,,,/Fonts/"), "./#Segoe UI")
         ' A column as wide as the largest page keeps the table in one column instead of being
