@@ -56,7 +56,7 @@ Partial Public Class ModiryatShahrHa
             Dim cDocument As New XmlDocument
             ' With no resolver, the response parser fetches no external DTDs or entities.
             cDocument.XmlResolver = Nothing
-            cDocument.LoadXml(cDecoder.ReadToEnd.ToString())
+            cDocument.LoadXml(cDecoder.ReadToEnd)
             If cDocument.SelectSingleNode("GeocodeResponse//status").InnerText = "OK" Then
                 txtNamShahr.Text = cDocument.SelectSingleNode("GeocodeResponse//result//formatted_address").InnerText
                 txtArz.Text = cDocument.SelectSingleNode("GeocodeResponse//result//geometry//location//lat").InnerText
@@ -84,7 +84,6 @@ Partial Public Class ModiryatShahrHa
             ' gives to Doc...<Item>. An Item outside it would not be found by any query here.
             Dim ns As XNamespace = Doc.Root.Name.NamespaceName
             Dim xmlRoot = Doc.Root
-            Dim index = 0
 
             Dim xmlNewElement As New XElement(ns + "Item")
             xmlNewElement.Add(New XAttribute("NamShahr", txtNamShahr.Text))

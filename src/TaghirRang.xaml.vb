@@ -12,7 +12,6 @@ Public Class TaghirRang
     Private Sub btnOK_Click(sender As Object, e As RoutedEventArgs) Handles btnOK.Click
         ' This closes a window opened with ShowDialog and becomes its return value.
         Me.DialogResult = True
-        Dim cd As New System.Windows.Forms.ColorDialog
     End Sub
 
     Private Sub btnLaghv_Click(sender As Object, e As RoutedEventArgs) Handles btnLaghv.Click
