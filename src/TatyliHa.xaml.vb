@@ -38,14 +38,14 @@ Public Class TatyliHa
     End Sub
 
     Private Sub GerftanTatyliHa()
-        Dim aa1 As ItemTatyliHa
+        Dim TatylItem As ItemTatyliHa
         ' Each calendar is read in its own Try, so an error while reading one list leaves the
         ' other lists loaded.
         Try
             For Each name As String In My.Settings.TarikhTatyliShamsi
                 Dim sp() As String = Split(name, "/")
-                aa1 = New ItemTatyliHa
-                With aa1
+                TatylItem = New ItemTatyliHa
+                With TatylItem
                     .Rooz = sp(0)
                     ' Entries are stored as "day/month" with a 1-based month. For example, "5/3"
                     ' is day 5 of the third name in the array, which is index 2.
@@ -53,7 +53,7 @@ Public Class TatyliHa
                     .NoveTaghvim = "هجری خورشیدی"
                 End With
                 sp = Nothing
-                dt.Add(aa1)
+                dt.Add(TatylItem)
             Next
         Catch ex As Exception
 
@@ -61,14 +61,14 @@ Public Class TatyliHa
         Try
             For Each name As String In My.Settings.TarikhTatyliHijri
                 Dim sp() As String = Split(name, "/")
-                aa1 = New ItemTatyliHa
-                With aa1
+                TatylItem = New ItemTatyliHa
+                With TatylItem
                     .Rooz = sp(0)
                     .Mah = DateConvertor.NamMahHayHijri(sp(1) - 1)
                     .NoveTaghvim = "هجری قمری"
                 End With
                 sp = Nothing
-                dt.Add(aa1)
+                dt.Add(TatylItem)
             Next
         Catch ex As Exception
 
@@ -76,14 +76,14 @@ Public Class TatyliHa
         Try
             For Each name As String In My.Settings.TarikhTatyliMiladi
                 Dim sp() As String = Split(name, "/")
-                aa1 = New ItemTatyliHa
-                With aa1
+                TatylItem = New ItemTatyliHa
+                With TatylItem
                     .Rooz = sp(0)
                     .Mah = DateConvertor.NamMahHayMiladi(sp(1) - 1)
                     .NoveTaghvim = "میلادی"
                 End With
                 sp = Nothing
-                dt.Add(aa1)
+                dt.Add(TatylItem)
             Next
         Catch ex As Exception
 
@@ -94,7 +94,7 @@ Public Class TatyliHa
         ' If the window was not opened with ShowDialog, setting DialogResult throws before
         ' anything below is saved.
         Me.DialogResult = True
-        Dim sal As String()
+        Dim NamMahHa As String()
         ' All three lists are rebuilt from dt, so removals made in the grid only reach the
         ' settings here.
         Try
@@ -117,23 +117,23 @@ Public Class TatyliHa
             ' btnAfzoodan_Click. An item with any other label is left out of the save.
             Select Case item.NoveTaghvim
                 Case "هجری خورشیدی"
-                    sal = TaghvimShamsi.NamMahHayShamsi
+                    NamMahHa = TaghvimShamsi.NamMahHayShamsi
                     ' IndexOf + 1 reverses the load mapping. For example, the third month name is
                     ' stored as "day/3".
-                    My.Settings.TarikhTatyliShamsi.Add(String.Format("{0}/{1}", item.Rooz, sal.ToList.IndexOf(item.Mah) + 1))
+                    My.Settings.TarikhTatyliShamsi.Add(String.Format("{0}/{1}", item.Rooz, NamMahHa.ToList.IndexOf(item.Mah) + 1))
 
                 Case "هجری قمری"
-                    sal = DateConvertor.NamMahHayHijri
-                    My.Settings.TarikhTatyliHijri.Add(String.Format("{0}/{1}", item.Rooz, sal.ToList.IndexOf(item.Mah) + 1))
+                    NamMahHa = DateConvertor.NamMahHayHijri
+                    My.Settings.TarikhTatyliHijri.Add(String.Format("{0}/{1}", item.Rooz, NamMahHa.ToList.IndexOf(item.Mah) + 1))
                 Case "میلادی"
-                    sal = DateConvertor.NamMahHayMiladi
-                    My.Settings.TarikhTatyliMiladi.Add(String.Format("{0}/{1}", item.Rooz, sal.ToList.IndexOf(item.Mah) + 1))
+                    NamMahHa = DateConvertor.NamMahHayMiladi
+                    My.Settings.TarikhTatyliMiladi.Add(String.Format("{0}/{1}", item.Rooz, NamMahHa.ToList.IndexOf(item.Mah) + 1))
 
             End Select
 
         Next
         My.Settings.Save()
-        sal = Nothing
+        NamMahHa = Nothing
     End Sub
 
     Private Sub btnLaghv_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnLaghv.Click

@@ -786,17 +786,17 @@ Public Class Tanzimat
     ''' </summary>
     Private Sub btnRangHayTaghvim_Click(sender As Object, e As RoutedEventArgs) Handles btnRangHayTaghvim.Click
 
-        Dim TaghirRang As New TaghirRangHayTaghvim
-        TaghirRang.Owner = Window.GetWindow(Me)
+        Dim TaghirRangHayTaghvimWin As New TaghirRangHayTaghvim
+        TaghirRangHayTaghvimWin.Owner = Window.GetWindow(Me)
 
-        TaghirRang.ShowDialog()
-        If TaghirRang.DialogResult = True Then
+        TaghirRangHayTaghvimWin.ShowDialog()
+        If TaghirRangHayTaghvimWin.DialogResult = True Then
             btnRangHayTaghvim.BorderBrush = New SolidColorBrush(My.Settings.RangZaminehTaghvim)
             btnRangHayTaghvim.Foreground = New SolidColorBrush(My.Settings.RangNevshtehTaghvim)
 
         End If
 
-        TaghirRang = Nothing
+        TaghirRangHayTaghvimWin = Nothing
 
     End Sub
 #End Region
