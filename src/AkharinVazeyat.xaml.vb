@@ -7,7 +7,7 @@ Class AkharinVazeyat
     Private Sub DaryaftAkharinVazeyat()
         Dim xmlDoc As XDocument = XDocument.Load(FileManKojast & "\Abzar\PayamResan\PayamResan.xml")
 
-        Dim bastehaysSMS As IEnumerable(Of XElement) = xmlDoc.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")).Where(Function(x) x.@Vazeyat <> 126 AndAlso x.@Vazeyat <> 34 AndAlso x.@Vazeyat <> 35 AndAlso x.@Vazeyat <> 34 AndAlso x.@Vazeyat <> 37 AndAlso x.@Vazeyat <> 38 AndAlso x.@Vazeyat <> 39)
+        Dim bastehaysSMS As IEnumerable(Of XElement) = xmlDoc.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")).Where(Function(x) x.@Vazeyat <> TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh AndAlso x.@Vazeyat <> TavabeSMS.BargashtiTavabeSMS.ResidehbeGooshy AndAlso x.@Vazeyat <> TavabeSMS.BargashtiTavabeSMS.NarisdehBeGooshy AndAlso x.@Vazeyat <> TavabeSMS.BargashtiTavabeSMS.ResidehbeGooshy AndAlso x.@Vazeyat <> TavabeSMS.BargashtiTavabeSMS.NarisdehBeMokhaberat AndAlso x.@Vazeyat <> TavabeSMS.BargashtiTavabeSMS.VazeyatNamoshakhas AndAlso x.@Vazeyat <> TavabeSMS.BargashtiTavabeSMS.ListSeiah)
 
 
         ' With nothing to check, the dialog closes with False and the service is never called.
@@ -29,7 +29,7 @@ Class AkharinVazeyat
         If bastehayGhadimi.Count > 0 Then
 
             For Each xe As XElement In bastehayGhadimi
-                xe.@Vazeyat = 38
+                xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.VazeyatNamoshakhas
             Next
 
             xmlDoc.Save(FileManKojast & "\Abzar\PayamResan\PayamResan.xml")
@@ -76,19 +76,19 @@ Class AkharinVazeyat
                 If intVazeyatha(i) >= -1 Then
 
                     If intVazeyatha(i) = -1 Then
-                        xe.@Vazeyat = 38
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.VazeyatNamoshakhas
                     ElseIf intVazeyatha(i) = 0 Then
-                        xe.@Vazeyat = 33
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.DarSafErsal
                     ElseIf intVazeyatha(i) = 1 Then
-                        xe.@Vazeyat = 34
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.ResidehbeGooshy
                     ElseIf intVazeyatha(i) = 2 Then
-                        xe.@Vazeyat = 35
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.NarisdehBeGooshy
                     ElseIf intVazeyatha(i) = 5 Then
-                        xe.@Vazeyat = 39
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.ListSeiah
                     ElseIf intVazeyatha(i) = 8 Then
-                        xe.@Vazeyat = 36
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.ResidehBeMokhaberat
                     ElseIf intVazeyatha(i) = 16 Then
-                        xe.@Vazeyat = 37
+                        xe.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.NarisdehBeMokhaberat
                     End If
 
                     ' Codes not listed keep the old status but still advance i.
@@ -123,7 +123,7 @@ Class AkharinVazeyat
             If vazeyatBargashty.Count > 0 Then
                 txtbInfo.Text = TabdilBargashtySMSBeTozih(vazeyatBargashty.ElementAt(0))
 
-                If vazeyatBargashty.ElementAt(0) = -30 Then
+                If vazeyatBargashty.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.Login Then
                     forKhoroosh = True
                     GoTo Khoroosh
                 Else

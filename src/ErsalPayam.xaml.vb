@@ -11,7 +11,7 @@ Class ErsalPayam
         ' Pending items have Vazeyat 126. Each IDDasteh group is sent as one batch, and smaller
         ' groups go first, so single messages are tried before batches.
         Dim Dastehha = From Item In xDoc.Descendants("{http://tempuri.org/PayamResan.xsd}Item") _
-                    Where Item.@Vazeyat = 126 _
+                    Where Item.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh _
                     Group By IDDasteh = Item.@IDDasteh Into Group _
                     Select Group _
                     Order By Group.Count
@@ -45,7 +45,7 @@ Class ErsalPayam
 
                     If YektaEgeRetorned > 0 Then
 
-                        Motaqayer.FirstOrDefault.@Vazeyat = -126
+                        Motaqayer.FirstOrDefault.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.VazeyatBarresyNashodeh
                         Motaqayer.FirstOrDefault.@Yekta = YektaEgeRetorned
                         Motaqayer.FirstOrDefault.@TarikhErsal = Now.ToString("s")
                         ' Saving after each group keeps groups already sent marked as sent if a
@@ -76,7 +76,7 @@ Class ErsalPayam
                     VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
                     txtbInfo.Text = TabdilBargashtySMSBeTozih(YektaEgeRetorned)
 
-                    If YektaEgeRetorned = -30 Then
+                    If YektaEgeRetorned = TavabeSMS.BargashtiTavabeSMS.Login Then
                         NeedToLogin = True
                         ' This jumps past DialogResult = True, so the dialog stays open and the
                         ' login window is shown.
@@ -84,7 +84,7 @@ Class ErsalPayam
                     End If
 
 
-                    If YektaEgeRetorned = -33 Then
+                    If YektaEgeRetorned = TavabeSMS.BargashtiTavabeSMS.Flash Then
 
                         ' Flash is only cleared here; the items stay at 126, so the next click
                         ' resends them as normal messages.
@@ -120,7 +120,7 @@ Class ErsalPayam
                         If AarayehYekta(Shomareh) > 0 Then
 
 
-                            Item.@Vazeyat = -126
+                            Item.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.VazeyatBarresyNashodeh
                             Item.@Yekta = AarayehYekta(Shomareh)
                             Item.@TarikhErsal = Now.ToString("s")
                             Shomareh += 1
@@ -162,12 +162,12 @@ Class ErsalPayam
                             ' the action taken.
                             txtbInfo.Text = TabdilBargashtySMSBeTozih(Result.ElementAt(0))
 
-                            If Result.ElementAt(0) = -30 Then
+                            If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.Login Then
                                 NeedToLogin = True
                                 GoTo NamayeshLogin
                             End If
 
-                            If Result.ElementAt(0) = -33 Then
+                            If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.Flash Then
 
                                 If MessageBox.Show("شما قادر به ارسال پیام به صورت فلش نیستید ." & vbCr & "آیا مایلید پیام ها به صورت عادی ارسال شوند ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
                                     For Each Item In Motaqayer
@@ -177,7 +177,7 @@ Class ErsalPayam
 
                             End If
 
-                            If Result.ElementAt(0) = -36 Then
+                            If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.MahdodyatDarErsalYekja Then
 
                                 If MessageBox.Show("تعداد ارسال پیام ها در ارسال گروهی بیش از حد مجاز است" & vbCr & "آیا مایلید پیام ها را پاک کنید ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
 

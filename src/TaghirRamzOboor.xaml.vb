@@ -37,7 +37,7 @@ Partial Public Class TaghirRamzOboor
             If Javab IsNot Nothing Then
                 Try
                     txtbInfo.Text = SubVaFuncEshteraky.TabdilBargashtySMSBeTozih(CInt(Javab))
-                    If Javab = -30 Then ghableVorod = True : GoTo pas
+                    If Javab = TavabeSMS.BargashtiTavabeSMS.Login Then ghableVorod = True : GoTo pas
                 Catch
                     txtbInfo.Text = "خطای نا مشخص"
                 End Try

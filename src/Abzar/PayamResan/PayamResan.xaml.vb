@@ -198,7 +198,7 @@ Partial Public Class PayamResan
                     str.Add(New XAttribute("Flash", chFlash.IsChecked))
                     ' Status 126 marks an item as queued and unsent; btnHazfErsalNashodeh removes
                     ' exactly this status.
-                    str.Add(New XAttribute("Vazeyat", CSByte(126)))
+                    str.Add(New XAttribute("Vazeyat", CSByte(TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh)))
                     str.Add(New XAttribute("IDDasteh", idDaseh))
 
                     daseh.Add(str)
@@ -260,7 +260,7 @@ Partial Public Class PayamResan
         If MessageBox.Show("حذف پیام های ارسال نشده را تایید می کنید ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RtlReading Or MessageBoxOptions.RightAlign) = _
             Windows.MessageBoxResult.Yes Then
             Dim xdoc As XDocument = XDocument.Load(FileManKojast + "\Abzar\PayamResan\PayamResan.xml")
-            Dim qa = From elm In xdoc.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")) Where elm.@Vazeyat = 126
+            Dim qa = From elm In xdoc.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")) Where elm.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh
 
             ' Remove copies the matched elements before detaching them, which allows the query to
             ' be removed in one call.
