@@ -10,13 +10,13 @@ Partial Public Class AfzoodanAza
     ''' </summary>
     Private Function GerftanAzayGorooh(ByVal xml As XDocument, ByVal IDGorooh As String) As System.Collections.Specialized.StringCollection
         Dim Aza = From elm In xml...<ItemAza> Where elm.Parent.Parent.@IDGorooh = IDGorooh
-        Dim Menu As New System.Collections.Specialized.StringCollection
+        Dim IDOzvha As New System.Collections.Specialized.StringCollection
 
         For Each elm As XElement In Aza
-            Menu.Add(elm.@IDOzv)
+            IDOzvha.Add(elm.@IDOzv)
         Next
 
-        Return Menu
+        Return IDOzvha
     End Function
 
     Private Sub AfzoodanAza_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded

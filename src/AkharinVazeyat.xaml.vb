@@ -20,7 +20,7 @@ Class AkharinVazeyat
 
         Dim forKhoroosh As Boolean = False
 
-        Dim row As ServiceSunCal.WebServiceSunCalendar = New ServiceSunCal.WebServiceSunCalendar
+        Dim WebService As ServiceSunCal.WebServiceSunCalendar = New ServiceSunCal.WebServiceSunCalendar
 
         ' Math.Abs also expires a send time in the future. Example: 13 hours gives 13 > 12 and
         ' status 38; 12 hours does not.
@@ -65,7 +65,7 @@ Class AkharinVazeyat
             ' Lets the text repaint before the blocking web call.
             System.Windows.Forms.Application.DoEvents()
 
-            intVazeyatha = row.NatijehSMS(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, bastehaySMSArray)
+            intVazeyatha = WebService.NatijehSMS(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, bastehaySMSArray)
 
             Dim i As Integer = 0
 

@@ -38,18 +38,18 @@ Partial Public Class BazyabiRamzOboor
 
     Private Sub Bazyabi(ByVal email As String)
         Dim ws As New ServiceSunCal.WebServiceSunCalendar
-        Dim Link As String = Nothing
+        Dim Javab As String = Nothing
         Dim res As Boolean = False
 
         Try
             txtbInfo.Text = "در حال بازیابی رمز عبور ..."
             System.Windows.Forms.Application.DoEvents()
 
-            Link = ws.BazyabiRamzOboor(email, email)
+            Javab = ws.BazyabiRamzOboor(email, email)
 
             ' A non-numeric reply makes CInt throw and lands in the general handler; a negative
             ' number is a server error code.
-            If CInt(Link) < 0 Then
+            If CInt(Javab) < 0 Then
                 Throw New Exception
             End If
 
@@ -60,12 +60,12 @@ Partial Public Class BazyabiRamzOboor
             Exit Sub
         Catch ex As Exception
             VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
-            ' Link still Nothing means no reply arrived, so it is reported as no connection.
-            If Link IsNot Nothing Then
+            ' Javab still Nothing means no reply arrived, so it is reported as no connection.
+            If Javab IsNot Nothing Then
                 Try
                     ' A non-numeric reply fails this conversion again and shows the unknown-error
                     ' text.
-                    txtbInfo.Text = TabdilBargashtySMSBeTozih(CInt(Link))
+                    txtbInfo.Text = TabdilBargashtySMSBeTozih(CInt(Javab))
                 Catch
                     txtbInfo.Text = "خطای نا مشخص"
                 End Try
@@ -76,7 +76,7 @@ Partial Public Class BazyabiRamzOboor
             Exit Sub
         End Try
 
-        Link = Nothing
+        Javab = Nothing
         ws = Nothing
         TaghirZaban(True)
         VisualStateManager.GoToElementState(LayoutRoot, "None", True)

@@ -18,22 +18,22 @@ Class ErsalPayam
 
         Dim NeedToLogin As Boolean = False
 
-        For Each Motaqayer In Dastehha 'Ersaly Goroohy
+        For Each Dasteh In Dastehha 'Ersaly Goroohy
 
-            Dim AarayehMatn(Motaqayer.Count - 1), AarayehMobile(Motaqayer.Count - 1) As String
+            Dim AarayehMatn(Dasteh.Count - 1), AarayehMobile(Dasteh.Count - 1) As String
             Dim Shomarandeh As Integer = 0
 
             'az in halqe baray ersale sms goroohy estefadeh mishavad ke voroodi el akhar , matnha va shomareha ra be arayeh tabdil konad ta betavan ba zedan 1 be shomarandeh matn va shomare mokhatab ra az an joda konad va be server marboot ersal konad
-            For Each isEjraeiGoroohy In Motaqayer
+            For Each Item In Dasteh
 
-                AarayehMatn(Shomarandeh) = isEjraeiGoroohy.@Matn
-                AarayehMobile(Shomarandeh) = isEjraeiGoroohy.@Mobile
+                AarayehMatn(Shomarandeh) = Item.@Matn
+                AarayehMobile(Shomarandeh) = Item.@Mobile
                 Shomarandeh += 1
 
             Next
             Shomarandeh = 0
 
-            If Motaqayer.Count = 1 Then 'One Sms in Dastehjam Is
+            If Dasteh.Count = 1 Then 'One Sms in Dastehjam Is
 
                 Dim YektaEgeRetorned As Long = 0
                 Try
@@ -41,13 +41,13 @@ Class ErsalPayam
                     txtbInfo.Text = "در حال ارسال پیام ..."
                     ' This lets the status text render before the blocking service call.
                     System.Windows.Forms.Application.DoEvents()
-                    YektaEgeRetorned = SMS.ErsalSMSTaki(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, Motaqayer.FirstOrDefault.@Matn, Motaqayer.FirstOrDefault.@Mobile, Motaqayer.FirstOrDefault.@Flash)
+                    YektaEgeRetorned = SMS.ErsalSMSTaki(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, Dasteh.FirstOrDefault.@Matn, Dasteh.FirstOrDefault.@Mobile, Dasteh.FirstOrDefault.@Flash)
 
                     If YektaEgeRetorned > 0 Then
 
-                        Motaqayer.FirstOrDefault.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.VazeyatBarresyNashodeh
-                        Motaqayer.FirstOrDefault.@Yekta = YektaEgeRetorned
-                        Motaqayer.FirstOrDefault.@TarikhErsal = Now.ToString("s")
+                        Dasteh.FirstOrDefault.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.VazeyatBarresyNashodeh
+                        Dasteh.FirstOrDefault.@Yekta = YektaEgeRetorned
+                        Dasteh.FirstOrDefault.@TarikhErsal = Now.ToString("s")
                         ' Saving after each group keeps groups already sent marked as sent if a
                         ' later group fails and the method exits.
                         xDoc.Save(FileManKojast & "\Abzar\PayamResan\PayamResan.xml")
@@ -89,7 +89,7 @@ Class ErsalPayam
                         ' Flash is only cleared here; the items stay at 126, so the next click
                         ' resends them as normal messages.
                         If MessageBox.Show("شما قادر به ارسال پیام به صورت فلش نیستید ." & vbCr & "آیا مایلید پیام ها به صورت عادی ارسال شوند ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
-                            For Each Item In Motaqayer
+                            For Each Item In Dasteh
                                 Item.@Flash = False
                             Next
                         End If
@@ -111,10 +111,10 @@ Class ErsalPayam
                     txtbInfo.Text = "در حال ارسال پیام های گروهی ..."
                     System.Windows.Forms.Application.DoEvents()
                     ' The whole batch uses the first item's Flash value.
-                    AarayehYekta = SMS.ErsalSMSGoroohy(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, AarayehMatn, AarayehMobile, Motaqayer.FirstOrDefault.@Flash)
+                    AarayehYekta = SMS.ErsalSMSGoroohy(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, AarayehMatn, AarayehMobile, Dasteh.FirstOrDefault.@Flash)
 
                     Dim Shomareh As Integer = 0
-                    For Each Item In Motaqayer
+                    For Each Item In Dasteh
                         ' Stops at the first non-positive id. Items before it are already marked
                         ' -126, and the Catch saves them as sent.
                         If AarayehYekta(Shomareh) > 0 Then
@@ -170,7 +170,7 @@ Class ErsalPayam
                             If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.Flash Then
 
                                 If MessageBox.Show("شما قادر به ارسال پیام به صورت فلش نیستید ." & vbCr & "آیا مایلید پیام ها به صورت عادی ارسال شوند ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
-                                    For Each Item In Motaqayer
+                                    For Each Item In Dasteh
                                         Item.@Flash = False
                                     Next
                                 End If
@@ -181,7 +181,7 @@ Class ErsalPayam
 
                                 If MessageBox.Show("تعداد ارسال پیام ها در ارسال گروهی بیش از حد مجاز است" & vbCr & "آیا مایلید پیام ها را پاک کنید ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
 
-                                    Motaqayer.Remove()
+                                    Dasteh.Remove()
 
                                 End If
 

@@ -48,7 +48,7 @@ Partial Public Class ImportShomareh
                 Return False
             End If
 
-            Dim CodeCehsSabtShode As List(Of ItemAshkhas) = New List(Of ItemAshkhas)
+            Dim AshkhasJadid As List(Of ItemAshkhas) = New List(Of ItemAshkhas)
             Dim i As Integer
 
             ' The Row elements include the header row, so four of them give MaxI = 3 and read data
@@ -141,7 +141,7 @@ Partial Public Class ImportShomareh
                 Next
 
                 ' Every row adds a contact, whether or not any of its cells mapped to a field.
-                CodeCehsSabtShode.Add(KasiKeMashghoolBeSabtAst)
+                AshkhasJadid.Add(KasiKeMashghoolBeSabtAst)
 
                 NAsliTedadSotun = Nothing 'بازنشانی دیم و جم
                 KasiKeMashghoolBeSabtAst = Nothing
@@ -150,8 +150,8 @@ Partial Public Class ImportShomareh
 
             i = Nothing
             ' An empty list still reaches the save, which writes the phone book back unchanged.
-            If Not SabtItemHayJadid(CodeCehsSabtShode, IDGorooh) Then Return False
-            CodeCehsSabtShode.Clear()
+            If Not SabtItemHayJadid(AshkhasJadid, IDGorooh) Then Return False
+            AshkhasJadid.Clear()
         Catch ex As Exception
 
             MsgBox(ex.Message)
@@ -205,10 +205,10 @@ Partial Public Class ImportShomareh
                 AshkhasItems.Add(XItem)
 
                 If Not IDGorooh Is Nothing Then
-                    Dim ArzEItemAza As XElement = New XElement("ItemAza")
-                    ArzEItemAza.Add(New XAttribute("IDOzv", kasiKeMAshghoolBeSabtAst.ID))
-                    GoroohItem.FirstOrDefault.Add(ArzEItemAza)
-                    ArzEItemAza = Nothing
+                    Dim XItemAza As XElement = New XElement("ItemAza")
+                    XItemAza.Add(New XAttribute("IDOzv", kasiKeMAshghoolBeSabtAst.ID))
+                    GoroohItem.FirstOrDefault.Add(XItemAza)
+                    XItemAza = Nothing
                 End If
 
                 ii += 1

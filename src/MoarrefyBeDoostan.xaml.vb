@@ -4,7 +4,7 @@ Partial Public Class MoarrefyBeDoostan
 
     Private Sub Moaarefy(ByVal EmailDoost As String, ByVal EmailKarbar As String, ByVal NamKarbar As String, ByVal NevshtehKarbar As String)
         Dim WebService As New ServiceSunCal.WebServiceSunCalendar
-        Dim IDe As String = Nothing
+        Dim Javab As String = Nothing
         Dim Berozresani As Boolean = False
         Try
             Me.txtbInfo.Text = "در حال ارسال معرفی برنامه"
@@ -13,11 +13,11 @@ Partial Public Class MoarrefyBeDoostan
 
             ' The service takes the user's name before the user's e-mail, unlike this method's
             ' parameter order.
-            IDe = WebService.Moaarefi(EmailDoost, NamKarbar, EmailKarbar, NevshtehKarbar)
+            Javab = WebService.Moaarefi(EmailDoost, NamKarbar, EmailKarbar, NevshtehKarbar)
 
             ' A negative result is a service error code. A non-numeric result makes CInt throw,
             ' which also lands in the general handler below.
-            If CInt(IDe) < 0 Then Throw New Exception
+            If CInt(Javab) < 0 Then Throw New Exception
         Catch Ine As Net.WebException
             VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
             Me.txtbInfo.Text = "عدم وجود ارتباط"
@@ -26,13 +26,13 @@ Partial Public Class MoarrefyBeDoostan
 
         Catch ex As Exception
             VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
-            ' IDe is still Nothing when the call failed before returning, so this is treated as no
+            ' Javab is still Nothing when the call failed before returning, so this is treated as no
             ' connection.
-            If Not IDe Is Nothing Then
+            If Not Javab Is Nothing Then
                 Try
                     ' CInt can throw here again for a non-numeric reply, which shows the
                     ' unknown-error text.
-                    Me.txtbInfo.Text = TabdilBargashtySMSBeTozih(CInt(IDe))
+                    Me.txtbInfo.Text = TabdilBargashtySMSBeTozih(CInt(Javab))
                 Catch
                     Me.txtbInfo.Text = "خطای نا مشخص"
                 End Try
@@ -42,7 +42,7 @@ Partial Public Class MoarrefyBeDoostan
             Forms.Application.DoEvents()
             Exit Sub
         End Try
-        IDe = Nothing
+        Javab = Nothing
         WebService = Nothing
         TaghirZaban(True)
         VisualStateManager.GoToElementState(LayoutRoot, "None", True)

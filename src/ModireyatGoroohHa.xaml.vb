@@ -31,12 +31,12 @@ Partial Public Class ModireyatGoroohHa
 
         ' Members sit two levels under their group (ItemGorooh > Aza > ItemAza), so the
         ' grandparent's IDGorooh picks the group.
-        Dim qGroohHa = From elm In xmlDaftarTelephone.Descendants("ItemAza") _
+        Dim qAza = From elm In xmlDaftarTelephone.Descendants("ItemAza") _
             Where elm.Parent.Parent.@IDGorooh.ToString.Equals(IDGorooh)
 
         lstAza.Items.Clear()
 
-        For Each item In qGroohHa
+        For Each item In qAza
 
             ' Each ItemAza holds only the contact's ID in IDOzv; the name comes from the Item
             ' element with the matching ID.
@@ -254,7 +254,7 @@ Partial Public Class ModireyatGoroohHa
 
             For Each itm As ListBoxItem In lstAza.SelectedItems
                 Dim qItm = From elm In qAzayGorooh _
-                Where elm.@IDOzv = CType(itm, ListBoxItem).Tag
+                Where elm.@IDOzv = itm.Tag
                 ' Every ItemAza in this group with that IDOzv is removed, so duplicate entries for
                 ' one contact go together.
                 qItm.Remove()

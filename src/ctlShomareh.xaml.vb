@@ -235,10 +235,10 @@ Public Class ctlShomareh
     End Sub
 
     Private Sub btnShomareh_Click(sender As Object, e As RoutedEventArgs)
-        Dim btNSederTaqvim As Button
-        btNSederTaqvim = CType(sender, Button)
-        ShomarehHayMobile.RemoveAt(ShomarehHayMobile.IndexOf(btNSederTaqvim.Tag))
-        wp.Children.Remove(btNSederTaqvim)
+        Dim btnShomareh As Button
+        btnShomareh = CType(sender, Button)
+        ShomarehHayMobile.RemoveAt(ShomarehHayMobile.IndexOf(btnShomareh.Tag))
+        wp.Children.Remove(btnShomareh)
     End Sub
 
     Private Sub lstJostejoo_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs) Handles lstJostejoo.SelectionChanged

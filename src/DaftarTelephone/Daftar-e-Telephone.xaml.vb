@@ -132,8 +132,8 @@ Public Class Daftar_e_Telephone
         elm.Add(New XAttribute("IDOzv", IDShakhs))
         Dim xls = From ez In xml.Descendants("Aza")
                   Where ez.Parent.Attribute("IDGorooh").Value = IDGorooh
-        Dim electeam As XElement = xls.FirstOrDefault()
-        electeam.Add(elm)
+        Dim elmAza As XElement = xls.FirstOrDefault()
+        elmAza.Add(elm)
         xml.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
         xls = Nothing
         xml = Nothing
@@ -330,8 +330,8 @@ Public Class Daftar_e_Telephone
     Private Sub mnuImportShomareh_Click(sender As Object, e As RoutedEventArgs) Handles mnuImportShomareh.Click
         ' The page sits in the main window's Frame, so its window is found through GetWindow.
         ' The list reloads only when the dialog returns True.
-        Dim OK As New ImportShomareh With {.Owner = Window.GetWindow(Me)}
-        If OK.ShowDialog Then
+        Dim Wnd As New ImportShomareh With {.Owner = Window.GetWindow(Me)}
+        If Wnd.ShowDialog Then
             Dim xdp As XmlDataProvider = CType(FindResource("xmlDP"), XmlDataProvider)
             xdp.Refresh()
             xdp = Nothing
@@ -339,8 +339,8 @@ Public Class Daftar_e_Telephone
     End Sub
 
     Private Sub mnuExportShomareh_Click(sender As Object, e As RoutedEventArgs) Handles mnuExportShomareh.Click
-        Dim OK As New ExportShomareh With {.Owner = Window.GetWindow(Me)}
-        OK.ShowDialog()
+        Dim Wnd As New ExportShomareh With {.Owner = Window.GetWindow(Me)}
+        Wnd.ShowDialog()
     End Sub
 
     Private Sub btnBishtar_Click(sender As Object, e As RoutedEventArgs) Handles btnBishtar.Click

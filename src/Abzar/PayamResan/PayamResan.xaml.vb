@@ -150,7 +150,7 @@ Partial Public Class PayamResan
     End Sub
 
     Private Sub txtMatnSMS_TextChanged(sender As Object, e As TextChangedEventArgs) Handles txtMatnSMS.TextChanged
-        Dim TedadeFarsi As Integer = -1
+        Dim TedadPayam As Integer = -1
         If txtMatnSMS.Text = Nothing Or txtMatnSMS.Text = "متن پیامک را وارد کنید ." Then
             Try
                 txtbTedadMandeh.Text = Nothing
@@ -161,17 +161,17 @@ Partial Public Class PayamResan
             End Try
         Else
 
-            If PayamFarsi(txtMatnSMS.Text, TedadeFarsi) Then
+            If PayamFarsi(txtMatnSMS.Text, TedadPayam) Then
 
                 ' The count shown is the absolute gap between the text length and the parts times
                 ' the part size. For example, 100 characters in 2 parts of 70 gives 40.
-                txtbTedadMandeh.Text = Math.Abs(Len(txtMatnSMS.Text) - (TedadeFarsi * My.Settings.ToolPayamFarsi))
+                txtbTedadMandeh.Text = Math.Abs(Len(txtMatnSMS.Text) - (TedadPayam * My.Settings.ToolPayamFarsi))
 
             Else
-                txtbTedadMandeh.Text = Math.Abs(Len(txtMatnSMS.Text) - (TedadeFarsi * My.Settings.ToolPayamLatin))
+                txtbTedadMandeh.Text = Math.Abs(Len(txtMatnSMS.Text) - (TedadPayam * My.Settings.ToolPayamLatin))
             End If
-            txtbTedadPayam.Text = TedadeFarsi
-            TedadeFarsi = 0
+            txtbTedadPayam.Text = TedadPayam
+            TedadPayam = 0
 
         End If
     End Sub
@@ -184,24 +184,24 @@ Partial Public Class PayamResan
                 ' New items take the root's namespace so that the Item queries elsewhere, which
                 ' use the same namespace, find them.
                 Dim ns As XNamespace = k.Root.Name.NamespaceName
-                Dim daseh As XElement = k.Root
+                Dim root As XElement = k.Root
                 ' One batch ID is shared by every item from this click, while each item gets its
                 ' own ID.
                 Dim idDaseh As String = Guid.NewGuid.ToString
-                For Each vareyNameh As String In Shomareh.ShomarehHayMobile
+                For Each mobile As String In Shomareh.ShomarehHayMobile
 
-                    Dim str As New XElement(ns + "Item")
-                    str.Add(New XAttribute("ID", Guid.NewGuid.ToString))
+                    Dim item As New XElement(ns + "Item")
+                    item.Add(New XAttribute("ID", Guid.NewGuid.ToString))
 
-                    str.Add(New XAttribute("Matn", txtMatnSMS.Text))
-                    str.Add(New XAttribute("Mobile", vareyNameh))
-                    str.Add(New XAttribute("Flash", chFlash.IsChecked))
+                    item.Add(New XAttribute("Matn", txtMatnSMS.Text))
+                    item.Add(New XAttribute("Mobile", mobile))
+                    item.Add(New XAttribute("Flash", chFlash.IsChecked))
                     ' Status 126 marks an item as queued and unsent; btnHazfErsalNashodeh removes
                     ' exactly this status.
-                    str.Add(New XAttribute("Vazeyat", CSByte(TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh)))
-                    str.Add(New XAttribute("IDDasteh", idDaseh))
+                    item.Add(New XAttribute("Vazeyat", CSByte(TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh)))
+                    item.Add(New XAttribute("IDDasteh", idDaseh))
 
-                    daseh.Add(str)
+                    root.Add(item)
 
 
                 Next
@@ -209,7 +209,7 @@ Partial Public Class PayamResan
                 k.Save(FileManKojast + "\Abzar\PayamResan\PayamResan.xml")
 
                 ns = Nothing
-                daseh = Nothing
+                root = Nothing
                 k = Nothing
                 idDaseh = Nothing
 
