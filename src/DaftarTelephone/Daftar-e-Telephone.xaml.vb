@@ -49,9 +49,9 @@ Public Class Daftar_e_Telephone
             ' result instead of the whole file.
             xdocu = XDocument.Load(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
             For Each xmlElm As XmlElement In lvDaftar.SelectedItems
-                xdocu.Descendants("Item").Where(Function(item) CStr((item.Attribute("ID").Value)) = CStr(xmlElm.GetAttribute("ID"))).FirstOrDefault.Remove()
+                xdocu.Descendants("Item").Where(Function(item) item.Attribute("ID").Value = xmlElm.GetAttribute("ID")).FirstOrDefault.Remove()
                 ' Also drops this contact's group memberships, so no ItemAza keeps its ID.
-                xdocu.Descendants("ItemAza").Where(Function(elm) CStr((elm.Attribute("IDOzv").Value)) = CStr(xmlElm.GetAttribute("ID"))).Remove()
+                xdocu.Descendants("ItemAza").Where(Function(elm) elm.Attribute("IDOzv").Value = xmlElm.GetAttribute("ID")).Remove()
             Next
             ' One save after all removals, so every selected row is written in a single pass.
             xdocu.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
@@ -72,23 +72,23 @@ Public Class Daftar_e_Telephone
         Dim xdp As XmlDataProvider = CType(FindResource("xmlDP"), XmlDataProvider)
         Dim xdocu As XDocument = XDocument.Load(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
         Dim itm = From elm In xdocu.Descendants("Item")
-                  Where CStr(elm.Attribute("AddressKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("AddressKhaneh").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("CodePostiKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("CodePostiKhaneh").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Email").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Famil").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("FaxKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("MahalKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Mobile").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Nam").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("NamMostaar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Shoghl").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("ShomarehSabetKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("ShomarehSabetKhaneh").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Website").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Nam").Value & " " & elm.Attribute("Famil").Value).ToString().Contains(search) = True
-                  Order By CStr(elm.Attribute("Famil").Value) Select elm
+                  Where elm.Attribute("AddressKar").Value.Contains(search) = True _
+                      Or elm.Attribute("AddressKhaneh").Value.Contains(search) = True _
+                      Or elm.Attribute("CodePostiKar").Value.Contains(search) = True _
+                      Or elm.Attribute("CodePostiKhaneh").Value.Contains(search) = True _
+                      Or elm.Attribute("Email").Value.Contains(search) = True _
+                      Or elm.Attribute("Famil").Value.Contains(search) = True _
+                      Or elm.Attribute("FaxKar").Value.Contains(search) = True _
+                      Or elm.Attribute("MahalKar").Value.Contains(search) = True _
+                      Or elm.Attribute("Mobile").Value.Contains(search) = True _
+                      Or elm.Attribute("Nam").Value.Contains(search) = True _
+                      Or elm.Attribute("NamMostaar").Value.Contains(search) = True _
+                      Or elm.Attribute("Shoghl").Value.Contains(search) = True _
+                      Or elm.Attribute("ShomarehSabetKar").Value.Contains(search) = True _
+                      Or elm.Attribute("ShomarehSabetKhaneh").Value.Contains(search) = True _
+                      Or elm.Attribute("Website").Value.Contains(search) = True _
+                      Or (elm.Attribute("Nam").Value & " " & elm.Attribute("Famil").Value).Contains(search) = True
+                  Order By elm.Attribute("Famil").Value Select elm
         ' The root and Ashkhas names match the provider's XPath, so the bound columns still find
         ' the Item rows.
         Dim xdo As New XDocument(

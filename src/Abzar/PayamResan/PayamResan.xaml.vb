@@ -64,7 +64,7 @@ Partial Public Class PayamResan
                             </TableCell>
                         </TableRow>
                         <!-- Data rows -->
-                        <%= From elm In q.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")).OrderByDescending(Function(m) CStr(m.@TarikhErsal)) _
+                        <%= From elm In q.Descendants(XName.Get("Item", "http://tempuri.org/PayamResan.xsd")).OrderByDescending(Function(m) m.@TarikhErsal) _
                             Select _
                             <TableRow xmlns="http://schemas.microsoft.com/winfx/2006/xaml/presentation" Background=<%= EntekhabRang() %>>
                                 <TableCell TextAlignment="Center" BorderThickness="1" BorderBrush="Gainsboro">
