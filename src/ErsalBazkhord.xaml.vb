@@ -4,7 +4,7 @@ Partial Public Class ErsalBazkhord
     Private Shared ReadOnly Property GerftanNamWindows() As String
         Get
             Dim os = System.Environment.OSVersion
-            Dim _enum As Integer = os.Platform
+            Dim platform As Integer = os.Platform
             Dim major As Integer = os.Version.Major
             Dim minor As Integer = os.Version.Minor
             Dim servicePack As String = (os).ServicePack
@@ -27,7 +27,7 @@ Partial Public Class ErsalBazkhord
 
             ' The key joins the platform enum value, major and minor as digits: Win32NT (2) with
             ' version 6.1 gives 261, Windows 7. Any combination not listed falls back to Unknown.
-            Dim key As Integer = Integer.Parse(String.Format("{0}{1}{2}", _enum, major, minor))
+            Dim key As Integer = Integer.Parse(String.Format("{0}{1}{2}", platform, major, minor))
             Dim name As String = ""
 
             If os_dic.TryGetValue(key, name) Then

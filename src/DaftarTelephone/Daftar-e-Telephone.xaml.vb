@@ -130,24 +130,24 @@ Public Class Daftar_e_Telephone
     Private Sub AfzoodanBeGorooh(xml As XDocument, IDGorooh As String, IDShakhs As String)
         Dim elm As XElement = New XElement("ItemAza")
         elm.Add(New XAttribute("IDOzv", IDShakhs))
-        Dim xls = From ez In xml.Descendants("Aza")
+        Dim qAza = From ez In xml.Descendants("Aza")
                   Where ez.Parent.Attribute("IDGorooh").Value = IDGorooh
-        Dim elmAza As XElement = xls.FirstOrDefault()
+        Dim elmAza As XElement = qAza.FirstOrDefault()
         elmAza.Add(elm)
         xml.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
-        xls = Nothing
+        qAza = Nothing
         xml = Nothing
     End Sub
     Private Sub HazfAzGorooh(xml As XDocument, IDGorooh As String, IDShakhs As String)
 
-        Dim xls = From ez In xml.Descendants("ItemAza")
+        Dim qAza = From ez In xml.Descendants("ItemAza")
                   Where ez.Parent.Parent.Attribute("IDGorooh").Value = IDGorooh And
                                                                        ez.Attribute("IDOzv").Value = IDShakhs
         ' Removes every matching ItemAza, so repeated entries for one member in a group go
         ' together.
-        xls.Remove()
+        qAza.Remove()
         xml.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
-        xls = Nothing
+        qAza = Nothing
         xml = Nothing
     End Sub
     ''' <summary>
