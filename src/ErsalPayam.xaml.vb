@@ -11,29 +11,29 @@ Class ErsalPayam
         ' Pending items have Vazeyat 126. Each IDDasteh group is sent as one batch, and smaller
         ' groups go first, so single messages are tried before batches.
         Dim Dastehha = From Item In xDoc.Descendants("{http://tempuri.org/PayamResan.xsd}Item") _
-                    Where Item.@Vazeyat = 126 _
+                    Where Item.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.ErsalNashodeh _
                     Group By IDDasteh = Item.@IDDasteh Into Group _
                     Select Group _
                     Order By Group.Count
 
         Dim NeedToLogin As Boolean = False
 
-        For Each Motaqayer In Dastehha 'Ersaly Goroohy
+        For Each Dasteh In Dastehha 'Ersaly Goroohy
 
-            Dim AarayehMatn(Motaqayer.Count - 1), AarayehMobile(Motaqayer.Count - 1) As String
+            Dim AarayehMatn(Dasteh.Count - 1), AarayehMobile(Dasteh.Count - 1) As String
             Dim Shomarandeh As Integer = 0
 
             'az in halqe baray ersale sms goroohy estefadeh mishavad ke voroodi el akhar , matnha va shomareha ra be arayeh tabdil konad ta betavan ba zedan 1 be shomarandeh matn va shomare mokhatab ra az an joda konad va be server marboot ersal konad
-            For Each isEjraeiGoroohy In Motaqayer
+            For Each Item In Dasteh
 
-                AarayehMatn(Shomarandeh) = isEjraeiGoroohy.@Matn
-                AarayehMobile(Shomarandeh) = isEjraeiGoroohy.@Mobile
+                AarayehMatn(Shomarandeh) = Item.@Matn
+                AarayehMobile(Shomarandeh) = Item.@Mobile
                 Shomarandeh += 1
 
             Next
             Shomarandeh = 0
 
-            If Motaqayer.Count = 1 Then 'One Sms in Dastehjam Is
+            If Dasteh.Count = 1 Then 'One Sms in Dastehjam Is
 
                 Dim YektaEgeRetorned As Long = 0
                 Try
@@ -41,13 +41,13 @@ Class ErsalPayam
                     txtbInfo.Text = "در حال ارسال پیام ..."
                     ' This lets the status text render before the blocking service call.
                     System.Windows.Forms.Application.DoEvents()
-                    YektaEgeRetorned = SMS.ErsalSMSTaki(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, Motaqayer.FirstOrDefault.@Matn, Motaqayer.FirstOrDefault.@Mobile, Motaqayer.FirstOrDefault.@Flash)
+                    YektaEgeRetorned = SMS.ErsalSMSTaki(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, Dasteh.FirstOrDefault.@Matn, Dasteh.FirstOrDefault.@Mobile, Dasteh.FirstOrDefault.@Flash)
 
                     If YektaEgeRetorned > 0 Then
 
-                        Motaqayer.FirstOrDefault.@Vazeyat = -126
-                        Motaqayer.FirstOrDefault.@Yekta = YektaEgeRetorned
-                        Motaqayer.FirstOrDefault.@TarikhErsal = Now.ToString("s")
+                        Dasteh.FirstOrDefault.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.VazeyatBarresyNashodeh
+                        Dasteh.FirstOrDefault.@Yekta = YektaEgeRetorned
+                        Dasteh.FirstOrDefault.@TarikhErsal = Now.ToString("s")
                         ' Saving after each group keeps groups already sent marked as sent if a
                         ' later group fails and the method exits.
                         xDoc.Save(FileManKojast & "\Abzar\PayamResan\PayamResan.xml")
@@ -76,7 +76,7 @@ Class ErsalPayam
                     VisualStateManager.GoToElementState(LayoutRoot, "Tavajoh", True)
                     txtbInfo.Text = TabdilBargashtySMSBeTozih(YektaEgeRetorned)
 
-                    If YektaEgeRetorned = -30 Then
+                    If YektaEgeRetorned = TavabeSMS.BargashtiTavabeSMS.Login Then
                         NeedToLogin = True
                         ' This jumps past DialogResult = True, so the dialog stays open and the
                         ' login window is shown.
@@ -84,12 +84,12 @@ Class ErsalPayam
                     End If
 
 
-                    If YektaEgeRetorned = -33 Then
+                    If YektaEgeRetorned = TavabeSMS.BargashtiTavabeSMS.Flash Then
 
                         ' Flash is only cleared here; the items stay at 126, so the next click
                         ' resends them as normal messages.
                         If MessageBox.Show("شما قادر به ارسال پیام به صورت فلش نیستید ." & vbCr & "آیا مایلید پیام ها به صورت عادی ارسال شوند ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
-                            For Each Item In Motaqayer
+                            For Each Item In Dasteh
                                 Item.@Flash = False
                             Next
                         End If
@@ -111,16 +111,16 @@ Class ErsalPayam
                     txtbInfo.Text = "در حال ارسال پیام های گروهی ..."
                     System.Windows.Forms.Application.DoEvents()
                     ' The whole batch uses the first item's Flash value.
-                    AarayehYekta = SMS.ErsalSMSGoroohy(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, AarayehMatn, AarayehMobile, Motaqayer.FirstOrDefault.@Flash)
+                    AarayehYekta = SMS.ErsalSMSGoroohy(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, AarayehMatn, AarayehMobile, Dasteh.FirstOrDefault.@Flash)
 
                     Dim Shomareh As Integer = 0
-                    For Each Item In Motaqayer
+                    For Each Item In Dasteh
                         ' Stops at the first non-positive id. Items before it are already marked
                         ' -126, and the Catch saves them as sent.
                         If AarayehYekta(Shomareh) > 0 Then
 
 
-                            Item.@Vazeyat = -126
+                            Item.@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.VazeyatBarresyNashodeh
                             Item.@Yekta = AarayehYekta(Shomareh)
                             Item.@TarikhErsal = Now.ToString("s")
                             Shomareh += 1
@@ -162,26 +162,26 @@ Class ErsalPayam
                             ' the action taken.
                             txtbInfo.Text = TabdilBargashtySMSBeTozih(Result.ElementAt(0))
 
-                            If Result.ElementAt(0) = -30 Then
+                            If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.Login Then
                                 NeedToLogin = True
                                 GoTo NamayeshLogin
                             End If
 
-                            If Result.ElementAt(0) = -33 Then
+                            If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.Flash Then
 
                                 If MessageBox.Show("شما قادر به ارسال پیام به صورت فلش نیستید ." & vbCr & "آیا مایلید پیام ها به صورت عادی ارسال شوند ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
-                                    For Each Item In Motaqayer
+                                    For Each Item In Dasteh
                                         Item.@Flash = False
                                     Next
                                 End If
 
                             End If
 
-                            If Result.ElementAt(0) = -36 Then
+                            If Result.ElementAt(0) = TavabeSMS.BargashtiTavabeSMS.MahdodyatDarErsalYekja Then
 
                                 If MessageBox.Show("تعداد ارسال پیام ها در ارسال گروهی بیش از حد مجاز است" & vbCr & "آیا مایلید پیام ها را پاک کنید ؟", "توجه", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.RightAlign Or MessageBoxOptions.RtlReading) = System.Windows.MessageBoxResult.Yes Then
 
-                                    Motaqayer.Remove()
+                                    Dasteh.Remove()
 
                                 End If
 

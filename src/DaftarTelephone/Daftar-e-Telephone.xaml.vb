@@ -49,9 +49,9 @@ Public Class Daftar_e_Telephone
             ' result instead of the whole file.
             xdocu = XDocument.Load(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
             For Each xmlElm As XmlElement In lvDaftar.SelectedItems
-                xdocu.Descendants("Item").Where(Function(item) CStr((item.Attribute("ID").Value)) = CStr(xmlElm.GetAttribute("ID"))).FirstOrDefault.Remove()
+                xdocu.Descendants("Item").Where(Function(item) item.Attribute("ID").Value = xmlElm.GetAttribute("ID")).FirstOrDefault.Remove()
                 ' Also drops this contact's group memberships, so no ItemAza keeps its ID.
-                xdocu.Descendants("ItemAza").Where(Function(elm) CStr((elm.Attribute("IDOzv").Value)) = CStr(xmlElm.GetAttribute("ID"))).Remove()
+                xdocu.Descendants("ItemAza").Where(Function(elm) elm.Attribute("IDOzv").Value = xmlElm.GetAttribute("ID")).Remove()
             Next
             ' One save after all removals, so every selected row is written in a single pass.
             xdocu.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
@@ -72,23 +72,23 @@ Public Class Daftar_e_Telephone
         Dim xdp As XmlDataProvider = CType(FindResource("xmlDP"), XmlDataProvider)
         Dim xdocu As XDocument = XDocument.Load(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
         Dim itm = From elm In xdocu.Descendants("Item")
-                  Where CStr(elm.Attribute("AddressKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("AddressKhaneh").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("CodePostiKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("CodePostiKhaneh").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Email").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Famil").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("FaxKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("MahalKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Mobile").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Nam").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("NamMostaar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Shoghl").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("ShomarehSabetKar").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("ShomarehSabetKhaneh").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Website").Value).Contains(search) = True _
-                      Or CStr(elm.Attribute("Nam").Value & " " & elm.Attribute("Famil").Value).ToString().Contains(search) = True
-                  Order By CStr(elm.Attribute("Famil").Value) Select elm
+                  Where elm.Attribute("AddressKar").Value.Contains(search) = True _
+                      Or elm.Attribute("AddressKhaneh").Value.Contains(search) = True _
+                      Or elm.Attribute("CodePostiKar").Value.Contains(search) = True _
+                      Or elm.Attribute("CodePostiKhaneh").Value.Contains(search) = True _
+                      Or elm.Attribute("Email").Value.Contains(search) = True _
+                      Or elm.Attribute("Famil").Value.Contains(search) = True _
+                      Or elm.Attribute("FaxKar").Value.Contains(search) = True _
+                      Or elm.Attribute("MahalKar").Value.Contains(search) = True _
+                      Or elm.Attribute("Mobile").Value.Contains(search) = True _
+                      Or elm.Attribute("Nam").Value.Contains(search) = True _
+                      Or elm.Attribute("NamMostaar").Value.Contains(search) = True _
+                      Or elm.Attribute("Shoghl").Value.Contains(search) = True _
+                      Or elm.Attribute("ShomarehSabetKar").Value.Contains(search) = True _
+                      Or elm.Attribute("ShomarehSabetKhaneh").Value.Contains(search) = True _
+                      Or elm.Attribute("Website").Value.Contains(search) = True _
+                      Or (elm.Attribute("Nam").Value & " " & elm.Attribute("Famil").Value).Contains(search) = True
+                  Order By elm.Attribute("Famil").Value Select elm
         ' The root and Ashkhas names match the provider's XPath, so the bound columns still find
         ' the Item rows.
         Dim xdo As New XDocument(
@@ -130,24 +130,24 @@ Public Class Daftar_e_Telephone
     Private Sub AfzoodanBeGorooh(xml As XDocument, IDGorooh As String, IDShakhs As String)
         Dim elm As XElement = New XElement("ItemAza")
         elm.Add(New XAttribute("IDOzv", IDShakhs))
-        Dim xls = From ez In xml.Descendants("Aza")
+        Dim qAza = From ez In xml.Descendants("Aza")
                   Where ez.Parent.Attribute("IDGorooh").Value = IDGorooh
-        Dim electeam As XElement = xls.FirstOrDefault()
-        electeam.Add(elm)
+        Dim elmAza As XElement = qAza.FirstOrDefault()
+        elmAza.Add(elm)
         xml.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
-        xls = Nothing
+        qAza = Nothing
         xml = Nothing
     End Sub
     Private Sub HazfAzGorooh(xml As XDocument, IDGorooh As String, IDShakhs As String)
 
-        Dim xls = From ez In xml.Descendants("ItemAza")
+        Dim qAza = From ez In xml.Descendants("ItemAza")
                   Where ez.Parent.Parent.Attribute("IDGorooh").Value = IDGorooh And
                                                                        ez.Attribute("IDOzv").Value = IDShakhs
         ' Removes every matching ItemAza, so repeated entries for one member in a group go
         ' together.
-        xls.Remove()
+        qAza.Remove()
         xml.Save(FileManKojast & "\DaftarTelephone\DaftarTelephone.xml")
-        xls = Nothing
+        qAza = Nothing
         xml = Nothing
     End Sub
     ''' <summary>
@@ -330,8 +330,8 @@ Public Class Daftar_e_Telephone
     Private Sub mnuImportShomareh_Click(sender As Object, e As RoutedEventArgs) Handles mnuImportShomareh.Click
         ' The page sits in the main window's Frame, so its window is found through GetWindow.
         ' The list reloads only when the dialog returns True.
-        Dim OK As New ImportShomareh With {.Owner = Window.GetWindow(Me)}
-        If OK.ShowDialog Then
+        Dim Wnd As New ImportShomareh With {.Owner = Window.GetWindow(Me)}
+        If Wnd.ShowDialog Then
             Dim xdp As XmlDataProvider = CType(FindResource("xmlDP"), XmlDataProvider)
             xdp.Refresh()
             xdp = Nothing
@@ -339,8 +339,8 @@ Public Class Daftar_e_Telephone
     End Sub
 
     Private Sub mnuExportShomareh_Click(sender As Object, e As RoutedEventArgs) Handles mnuExportShomareh.Click
-        Dim OK As New ExportShomareh With {.Owner = Window.GetWindow(Me)}
-        OK.ShowDialog()
+        Dim Wnd As New ExportShomareh With {.Owner = Window.GetWindow(Me)}
+        Wnd.ShowDialog()
     End Sub
 
     Private Sub btnBishtar_Click(sender As Object, e As RoutedEventArgs) Handles btnBishtar.Click
