@@ -21,7 +21,7 @@ Public Class TaskTray
         System.Net.ServicePointManager.Expect100Continue = False
         AddHandler SystemEvents.PowerModeChanged, AddressOf Me.SystemEvents_PowerModeChanged
         'طی بازگشت سیستم عامل از حالت صبر
-        AddHandler SystemEvents.TimeChanged, AddressOf Me.ZamamnTaghirKard
+        AddHandler SystemEvents.TimeChanged, AddressOf Me.ZamanTaghirKard
 
         ' Upgrade copies user settings from the previous version's config. Clearing the flag and
         ' saving makes this happen once.
@@ -62,17 +62,17 @@ Public Class TaskTray
     Private Shared Sub StartSilent()
         Try
             Thread.Sleep(10000)
-            Dim html As System.Diagnostics.Process
-            html = System.Diagnostics.Process.Start(System.IO.Path.Combine( _
+            Dim updater As System.Diagnostics.Process
+            updater = System.Diagnostics.Process.Start(System.IO.Path.Combine( _
                  System.Windows.Forms.Application.StartupPath, "updater.exe"), "/silent")
             ' Close only releases this process handle; the updater keeps running.
-            html.Close()
+            updater.Close()
         Catch ex As Exception
 
         End Try
     End Sub
 
-    Private Sub ZamamnTaghirKard(ByVal s As Object, ByVal e As EventArgs)
+    Private Sub ZamanTaghirKard(ByVal s As Object, ByVal e As EventArgs)
         'در صورت تغییر زمان
 
         SalJary = Shamsi.GetYear(Now)
@@ -198,10 +198,10 @@ Public Class TaskTray
 
         If My.Settings.DaghighehYekbar > 0 Then
 
-            Dim dispatcherTimerYebdar As New DispatcherTimer()
-            AddHandler dispatcherTimerYebdar.Tick, AddressOf dispatcherTimerYebdar_Tick
-            dispatcherTimerYebdar.Interval = New TimeSpan(0, My.Settings.DaghighehYekbar, 0)
-            dispatcherTimerYebdar.Start()
+            Dim dispatcherTimerYekbar As New DispatcherTimer()
+            AddHandler dispatcherTimerYekbar.Tick, AddressOf dispatcherTimerYekbar_Tick
+            dispatcherTimerYekbar.Interval = New TimeSpan(0, My.Settings.DaghighehYekbar, 0)
+            dispatcherTimerYekbar.Start()
 
         End If
 
@@ -595,7 +595,7 @@ Public Class TaskTray
         AddHandler DarbarehToolStripMenuItem.Click, AddressOf Me.NamyeshDarbareh
         AddHandler MizKetabMenuItem.Click, AddressOf Me.NamyeshMizKetab
         AddHandler HamahangSaziToolStripMenuItem.Click, AddressOf Me.NamayeshHamahangSazi
-        AddHandler TarikhToClipboardToolStripMenuItem.DropDownOpening, AddressOf Me.BeforePopupToolStripMenuItem_Click
+        AddHandler TarikhToClipboardToolStripMenuItem.DropDownOpening, AddressOf Me.TarikhToClipboardToolStripMenuItem_DropDownOpening
 
     End Sub 'HookEvents
 
@@ -712,8 +712,8 @@ Public Class TaskTray
             AbyatHast = True
 
 
-            Dim mij As New Abyat(My.Settings.PostehEntekhaby)
-            AddHandler mij.Closed, AddressOf Me.WindowAbyat_Closed
+            Dim mizKetab As New Abyat(My.Settings.PostehEntekhaby)
+            AddHandler mizKetab.Closed, AddressOf Me.WindowAbyat_Closed
 
         End If
 
@@ -845,7 +845,7 @@ Public Class TaskTray
     ''' <summary>
     ''' تایمر نمایش کتاب خاموش در نوار متنی بالایی
     ''' </summary>
-    Private Sub dispatcherTimerYebdar_Tick(sender As Object, e As EventArgs)
+    Private Sub dispatcherTimerYekbar_Tick(sender As Object, e As EventArgs)
 
         ' Zero stops this timer for the rest of the run. It is created only at startup, and only
         ' when the value is above zero.
@@ -856,16 +856,16 @@ Public Class TaskTray
             ' from the next tick without a restart.
             CType(sender, DispatcherTimer).Interval = New TimeSpan(0, My.Settings.DaghighehYekbar, 0)
 
-            Dim KAmadeh As Integer
+            Dim KodamKetab As Integer
             Static KodamRooz As Integer
 
             If My.Settings.KetabHayEntekhaby.Count > 0 Then
                 ' The chosen index is treated as one-based, so one is subtracted when indexing the
                 ' list.
-                KAmadeh = SubVaFuncEshteraky.RandomSelect(1, My.Settings.KetabHayEntekhaby.Count)
+                KodamKetab = SubVaFuncEshteraky.RandomSelect(1, My.Settings.KetabHayEntekhaby.Count)
 
                 ' The path is relative to the working folder (the program's folder), not FileManKojast.
-                Dim xmlDocTempKetab As XDocument = XDocument.Load(".\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KAmadeh - 1) & ".xml")
+                Dim xmlDocTempKetab As XDocument = XDocument.Load(".\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KodamKetab - 1) & ".xml")
 
                 Dim matn = From elm In xmlDocTempKetab.Descendants("{http://tempuri.org/Ketab.xsd}Item") Select m = elm.@Matn
 
@@ -1105,18 +1105,18 @@ Public Class TaskTray
                 Dim clsOwg As New clsOvghatSharee
 
 
-                Dim RooaBaady As Date = Now
-                Dim RoozEblagh As Date
-                Dim CahrebOwmadKhor As Date
-                Dim GhorobeKhor As Date
-                Dim RoozEblagh2 As Date
-                Dim GhorobeKhor2 As Date
+                Dim RoozBaady As Date = Now
+                Dim AzanSobh As Date
+                Dim TolooEffogh As Date
+                Dim AzanZohr As Date
+                Dim GhoroobeEffogh As Date
+                Dim AzanMaghreb As Date
 
-                Dim enTedaL1 As DateTime
-                Dim enTedaL2 As DateTime
-                Dim enTedaL3 As DateTime
-                Dim enTedaL4 As DateTime
-                Dim enTedaL5 As DateTime
+                Dim ZamanAzanSobh As DateTime
+                Dim ZamanTolooEffogh As DateTime
+                Dim ZamanAzanZohr As DateTime
+                Dim ZamanGhoroobeEffogh As DateTime
+                Dim ZamanAzanMaghreb As DateTime
 
                 ' Starts from today and moves forward one day at a time until the last of the five
                 ' times is not yet past. After that day's last event, the next day's times are
@@ -1129,38 +1129,38 @@ Public Class TaskTray
                     EmsooliAzanMaghreb = Nothing
 
                     ' ProcessALL takes a zero-based month and day, hence the minus one on both.
-                    ' Its five outputs come back as strings in the fixed order used for enTedaL1
-                    ' to enTedaL5, and CDate parses them.
-                    clsOwg.ProcessALL(TaghvimShamsi.Shamsi.GetMonth(RooaBaady) - 1, TaghvimShamsi.Shamsi.GetDayOfMonth(RooaBaady) - 1, My.Settings.ToolGoghrafyaeiShahrEntekhaby, My.Settings.ArzGoghrafyaeiShahrEntekhaby, EmsooliAzanSobh, EmsooliTolooEffogh, EmsooliAzanZohr, EmsooliGhoroobeEffogh, EmsooliAzanMaghreb)
+                    ' Its five outputs come back as strings in the fixed order used for ZamanAzanSobh
+                    ' to ZamanAzanMaghreb, and CDate parses them.
+                    clsOwg.ProcessALL(TaghvimShamsi.Shamsi.GetMonth(RoozBaady) - 1, TaghvimShamsi.Shamsi.GetDayOfMonth(RoozBaady) - 1, My.Settings.ToolGoghrafyaeiShahrEntekhaby, My.Settings.ArzGoghrafyaeiShahrEntekhaby, EmsooliAzanSobh, EmsooliTolooEffogh, EmsooliAzanZohr, EmsooliGhoroobeEffogh, EmsooliAzanMaghreb)
 
-                    RoozEblagh = CDate(EmsooliAzanSobh)
-                    CahrebOwmadKhor = CDate(EmsooliTolooEffogh)
-                    GhorobeKhor = CDate(EmsooliAzanZohr)
-                    RoozEblagh2 = CDate(EmsooliGhoroobeEffogh)
-                    GhorobeKhor2 = CDate(EmsooliAzanMaghreb)
+                    AzanSobh = CDate(EmsooliAzanSobh)
+                    TolooEffogh = CDate(EmsooliTolooEffogh)
+                    AzanZohr = CDate(EmsooliAzanZohr)
+                    GhoroobeEffogh = CDate(EmsooliGhoroobeEffogh)
+                    AzanMaghreb = CDate(EmsooliAzanMaghreb)
 
                     ' With OwghatTabestany set, months 1 to 6 are shifted one hour later. Month 1
                     ' day 1 and month 6 day 31 get the hour added and removed again, so those two
                     ' days end up unshifted.
                     If My.Settings.OwghatTabestany = True Then
 
-                        If TaghvimShamsi.Shamsi.GetMonth(RooaBaady) > 6 Then
+                        If TaghvimShamsi.Shamsi.GetMonth(RoozBaady) > 6 Then
                             'Do nothing
                         Else
-                            RoozEblagh = RoozEblagh.AddHours(1)
-                            CahrebOwmadKhor = CahrebOwmadKhor.AddHours(1)
-                            GhorobeKhor = GhorobeKhor.AddHours(1)
-                            RoozEblagh2 = RoozEblagh2.AddHours(1)
-                            GhorobeKhor2 = GhorobeKhor2.AddHours(1)
+                            AzanSobh = AzanSobh.AddHours(1)
+                            TolooEffogh = TolooEffogh.AddHours(1)
+                            AzanZohr = AzanZohr.AddHours(1)
+                            GhoroobeEffogh = GhoroobeEffogh.AddHours(1)
+                            AzanMaghreb = AzanMaghreb.AddHours(1)
 
-                            If (TaghvimShamsi.Shamsi.GetMonth(RooaBaady) = 6 AndAlso TaghvimShamsi.Shamsi.GetDayOfMonth(RooaBaady) = 31) Or (TaghvimShamsi.Shamsi.GetMonth(RooaBaady) = 1 AndAlso TaghvimShamsi.Shamsi.GetDayOfMonth(RooaBaady) = 1) Then
+                            If (TaghvimShamsi.Shamsi.GetMonth(RoozBaady) = 6 AndAlso TaghvimShamsi.Shamsi.GetDayOfMonth(RoozBaady) = 31) Or (TaghvimShamsi.Shamsi.GetMonth(RoozBaady) = 1 AndAlso TaghvimShamsi.Shamsi.GetDayOfMonth(RoozBaady) = 1) Then
 
                                 ' تنظیم ساعت شرعی در ابتدای شروع به کار ساعت تابستانی
-                                RoozEblagh = RoozEblagh.AddHours(-1)
-                                CahrebOwmadKhor = CahrebOwmadKhor.AddHours(-1)
-                                GhorobeKhor = GhorobeKhor.AddHours(-1)
-                                RoozEblagh2 = RoozEblagh2.AddHours(-1)
-                                GhorobeKhor2 = GhorobeKhor2.AddHours(-1)
+                                AzanSobh = AzanSobh.AddHours(-1)
+                                TolooEffogh = TolooEffogh.AddHours(-1)
+                                AzanZohr = AzanZohr.AddHours(-1)
+                                GhoroobeEffogh = GhoroobeEffogh.AddHours(-1)
+                                AzanMaghreb = AzanMaghreb.AddHours(-1)
 
                             End If
 
@@ -1169,38 +1169,38 @@ Public Class TaskTray
                     End If
 
                     ' Only the hour and minute of each computed time are kept. They are placed on
-                    ' the Gregorian date of RooaBaady with zero seconds, which keeps the equality
+                    ' the Gregorian date of RoozBaady with zero seconds, which keeps the equality
                     ' test above workable.
-                    enTedaL1 = New DateTime(RooaBaady.Year, RooaBaady.Month, RooaBaady.Day, RoozEblagh.Hour, RoozEblagh.Minute, 0)
-                    enTedaL2 = New DateTime(RooaBaady.Year, RooaBaady.Month, RooaBaady.Day, CahrebOwmadKhor.Hour, CahrebOwmadKhor.Minute, 0)
-                    enTedaL3 = New DateTime(RooaBaady.Year, RooaBaady.Month, RooaBaady.Day, GhorobeKhor.Hour, GhorobeKhor.Minute, 0)
+                    ZamanAzanSobh = New DateTime(RoozBaady.Year, RoozBaady.Month, RoozBaady.Day, AzanSobh.Hour, AzanSobh.Minute, 0)
+                    ZamanTolooEffogh = New DateTime(RoozBaady.Year, RoozBaady.Month, RoozBaady.Day, TolooEffogh.Hour, TolooEffogh.Minute, 0)
+                    ZamanAzanZohr = New DateTime(RoozBaady.Year, RoozBaady.Month, RoozBaady.Day, AzanZohr.Hour, AzanZohr.Minute, 0)
 
-                    enTedaL4 = New DateTime(RooaBaady.Year, RooaBaady.Month, RooaBaady.Day, RoozEblagh2.Hour, RoozEblagh2.Minute, 0)
-                    enTedaL5 = New DateTime(RooaBaady.Year, RooaBaady.Month, RooaBaady.Day, GhorobeKhor2.Hour, GhorobeKhor2.Minute, 0)
+                    ZamanGhoroobeEffogh = New DateTime(RoozBaady.Year, RoozBaady.Month, RoozBaady.Day, GhoroobeEffogh.Hour, GhoroobeEffogh.Minute, 0)
+                    ZamanAzanMaghreb = New DateTime(RoozBaady.Year, RoozBaady.Month, RoozBaady.Day, AzanMaghreb.Hour, AzanMaghreb.Minute, 0)
 
-                    If enTedaL5 >= Now() Then Exit Do
+                    If ZamanAzanMaghreb >= Now() Then Exit Do
 
 
-                    RooaBaady = RooaBaady.AddDays(1)
+                    RoozBaady = RoozBaady.AddDays(1)
                 Loop
 
                 ' The first time strictly after now is chosen, checking from the earliest event to
                 ' the latest.
-                If enTedaL1 > Now() Then
+                If ZamanAzanSobh > Now() Then
                     My.Settings.KodamOwghatSharee = 0
-                    My.Settings.OwghatShareeBaady = enTedaL1
-                ElseIf enTedaL2 > Now() Then
+                    My.Settings.OwghatShareeBaady = ZamanAzanSobh
+                ElseIf ZamanTolooEffogh > Now() Then
                     My.Settings.KodamOwghatSharee = 1
-                    My.Settings.OwghatShareeBaady = enTedaL2
-                ElseIf enTedaL3 > Now() Then
+                    My.Settings.OwghatShareeBaady = ZamanTolooEffogh
+                ElseIf ZamanAzanZohr > Now() Then
                     My.Settings.KodamOwghatSharee = 2
-                    My.Settings.OwghatShareeBaady = enTedaL3
-                ElseIf enTedaL4 > Now() Then
+                    My.Settings.OwghatShareeBaady = ZamanAzanZohr
+                ElseIf ZamanGhoroobeEffogh > Now() Then
                     My.Settings.KodamOwghatSharee = 3
-                    My.Settings.OwghatShareeBaady = enTedaL4
-                ElseIf enTedaL5 > Now() Then
+                    My.Settings.OwghatShareeBaady = ZamanGhoroobeEffogh
+                ElseIf ZamanAzanMaghreb > Now() Then
                     My.Settings.KodamOwghatSharee = 4
-                    My.Settings.OwghatShareeBaady = enTedaL5
+                    My.Settings.OwghatShareeBaady = ZamanAzanMaghreb
                 End If
 
                 My.Settings.Save()
@@ -1211,18 +1211,18 @@ Public Class TaskTray
                 EmsooliGhoroobeEffogh = Nothing
                 EmsooliAzanMaghreb = Nothing
 
-                enTedaL1 = Nothing
-                enTedaL2 = Nothing
-                enTedaL3 = Nothing
-                enTedaL4 = Nothing
-                enTedaL5 = Nothing
+                ZamanAzanSobh = Nothing
+                ZamanTolooEffogh = Nothing
+                ZamanAzanZohr = Nothing
+                ZamanGhoroobeEffogh = Nothing
+                ZamanAzanMaghreb = Nothing
 
 
-                RoozEblagh = Nothing
-                CahrebOwmadKhor = Nothing
-                GhorobeKhor = Nothing
-                RoozEblagh2 = Nothing
-                GhorobeKhor2 = Nothing
+                AzanSobh = Nothing
+                TolooEffogh = Nothing
+                AzanZohr = Nothing
+                GhoroobeEffogh = Nothing
+                AzanMaghreb = Nothing
 
                 clsOwg = Nothing
 
@@ -1258,7 +1258,7 @@ Public Class TaskTray
     ''' <summary>
     ''' The texts are rebuilt each time the submenu opens, so they show the current date.
     ''' </summary>
-    Private Sub BeforePopupToolStripMenuItem_Click(s As Object, e As EventArgs)
+    Private Sub TarikhToClipboardToolStripMenuItem_DropDownOpening(s As Object, e As EventArgs)
         ' The handlers added below on the last opening are taken off first, so each item has one.
         For Each t As ToolStripItem In TarikhToClipboardToolStripMenuItem.DropDownItems
             RemoveHandler t.Click, AddressOf mnutClipboard_Click
