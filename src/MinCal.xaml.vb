@@ -82,8 +82,8 @@ Public Property NamayeshRoozHayTatyl As Boolean
     ''' </summary>
     Public Sub AmadehSaziRoozHa(Optional ByVal s As Integer = -1, Optional ByVal m As Byte = 0, Optional ByVal r As Byte = 0)
         Dim mb, k As Integer
-        Dim GhabelOstadCKE, Mah As Date
-        Dim idAvvalehSal As Byte
+        Dim TarikhMiladiSelolAval, TarikhCell As Date
+        Dim RoozMahBaady As Byte
         Dim CellKalGhably, CellKalBaady, Sotoon, SatrEsheni, RoozJary As Byte
         Dim rb As RadioButton
 
@@ -103,43 +103,43 @@ Public Property NamayeshRoozHayTatyl As Boolean
         ' 1 to 8.
         mb = SubVaFunctionEshterakyBaynTaghvimHa.MohasebehSelolRoozShoroMah(s, m)
         k = SubVaFunctionEshterakyBaynTaghvimHa.MohasebehSelolRoozShoroMahBad(s, m, mb)
-        GhabelOstadCKE = Nothing
-        ' GhabelOstadCKE is used as the date of cell 0; every cell's date is that date plus its
+        TarikhMiladiSelolAval = Nothing
+        ' TarikhMiladiSelolAval is used as the date of cell 0; every cell's date is that date plus its
         ' index. CellKalGhably is the day number shown in cell 0.
-        CellKalGhably = SubVaFunctionEshterakyBaynTaghvimHa.MohasebhRoozShoroMahGhably(s, m, mb, GhabelOstadCKE)
+        CellKalGhably = SubVaFunctionEshterakyBaynTaghvimHa.MohasebhRoozShoroMahGhably(s, m, mb, TarikhMiladiSelolAval)
         CellKalBaady = 1
-        idAvvalehSal = 1
-        Mah = Nothing
+        RoozMahBaady = 1
+        TarikhCell = Nothing
         For i As Integer = 0 To 41
 
-            Mah = GhabelOstadCKE.AddDays(i)
+            TarikhCell = TarikhMiladiSelolAval.AddDays(i)
 
             ' Only the in-month branch passes False as the last argument; cells on either side are
             ' GheyrJary and get the out-of-month styles below.
             If i >= mb AndAlso i < k Then
-                iTaghvim.Add(New InfoMinCalRoozha(CellKalBaady, Mah, False, False, False))
+                iTaghvim.Add(New InfoMinCalRoozha(CellKalBaady, TarikhCell, False, False, False))
                 CellKalBaady += 1S
             ElseIf i >= k Then
-                iTaghvim.Add(New InfoMinCalRoozha(idAvvalehSal, Mah, False, False, True))
-                idAvvalehSal += 1S
+                iTaghvim.Add(New InfoMinCalRoozha(RoozMahBaady, TarikhCell, False, False, True))
+                RoozMahBaady += 1S
             Else
-                iTaghvim.Add(New InfoMinCalRoozha(CellKalGhably, Mah, False, False, True))
+                iTaghvim.Add(New InfoMinCalRoozha(CellKalGhably, TarikhCell, False, False, True))
                 CellKalGhably += 1S
             End If
             ' With holidays hidden, Tatyl keeps the False passed above.
             If NamayeshRoozHayTatyl Then
-                iTaghvim(i).Tatyl = SubVaFuncEshteraky.AyaTatylHast(Mah)
+                iTaghvim(i).Tatyl = SubVaFuncEshteraky.AyaTatylHast(TarikhCell)
             End If
         Next
-        mb = Nothing : k = Nothing : CellKalGhably = Nothing : CellKalBaady = Nothing : idAvvalehSal = Nothing : Mah = Nothing
+        mb = Nothing : k = Nothing : CellKalGhably = Nothing : CellKalBaady = Nothing : RoozMahBaady = Nothing : TarikhCell = Nothing
 
         ' This must run after iTaghvim holds all 42 cells and before the buttons below read their
         ' Payam flags.
         If AyaPayamha Then
-            Call MohasebehRokhdadhayMah(s, m, GhabelOstadCKE)
+            Call MohasebehRokhdadhayMah(s, m, TarikhMiladiSelolAval)
         End If
-        GhabelOstadCKE = Nothing
-        ' The six handlers removed here must match the six added at 271 to 276.
+        TarikhMiladiSelolAval = Nothing
+        ' The six handlers removed here must match the six added below.
         For Each ch As Object In grdRoozha.Children
             If TypeOf (ch) Is RadioButton Then
                 RemoveHandler CType(ch, RadioButton).PreviewKeyDown, AddressOf rooz_PreviewKeyDown
@@ -247,9 +247,9 @@ Public Property NamayeshRoozHayTatyl As Boolean
                 Anasor.Add("#" & rooz.Month & "/" & rooz.Day & "/" & rooz.Year & "#")
             Next
             jCell = -1
-            Dim FHK As IEnumerable(Of XElement) = From keyword In NamanYadavariha _
+            Dim YadavariTamamRoozHarRooz As IEnumerable(Of XElement) = From keyword In NamanYadavariha _
                         Where CType(keyword.Elements(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Double) = 1 And CType(keyword.Elements(XName.Get("TamamRooz", "http://tempuri.org/Yadavariha.xsd")).Value, Boolean)
-            For Each element As XElement In FHK
+            For Each element As XElement In YadavariTamamRoozHarRooz
                 ' Items reach this point only with TarikhShoro inside the window, so the lookup
                 ' finds a cell. The marking runs from that cell through TarikhPayan. For example,
                 ' jCell 30 with an end 20 days later gives CellShoro 20; cells 30 to 41 are marked
@@ -265,8 +265,8 @@ Public Property NamayeshRoozHayTatyl As Boolean
             ' Like the removal in the all-day helper, this deletes the Tekrar 1 all-day items from
             ' the loaded document. NamanYadavariha is deferred, so the next loop re-runs it and
             ' yields only the items that remain.
-            FHK.Remove()
-            FHK = Nothing
+            YadavariTamamRoozHarRooz.Remove()
+            YadavariTamamRoozHarRooz = Nothing
             ' Only Tekrar "0" items are marked here, on their single start day. Tekrar 1 items
             ' that are not all-day mark nothing in this method.
             For Each element As XElement In NamanYadavariha
@@ -290,7 +290,7 @@ Public Property NamayeshRoozHayTatyl As Boolean
                         ' TarikhShoro. The iteration starts at TarikhShoro, not at the window
                         ' start.
                         Dim ys As Date = CType(element.Elements(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")).Value, Date)
-                        Dim YekShamb As Byte = Weekday(CType(element.Elements(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")).Value, Date), FirstDayOfWeek.Saturday)
+                        Dim RoozHaftehShoro As Byte = Weekday(CType(element.Elements(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")).Value, Date), FirstDayOfWeek.Saturday)
                         Dim TaPayan As Date
                         If CType(element.Elements(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")).Value, Date) > KPalayeyn Then
                             TaPayan = KPalayeyn
@@ -302,9 +302,9 @@ Public Property NamayeshRoozHayTatyl As Boolean
                             ' If TaPayan is before ys, the count is negative, Enumerable.Range
                             ' throws, and the Catch leaves this item unmarked. Example: ys 10 days
                             ' before TaPayan gives a count of 11, days 0 to 10.
-                            For Each rasta As Date In From t As Integer In Enumerable.Range(0, (TaPayan - ys).Days + 1) Select ys.AddDays(t)
-                                If Weekday(rasta, FirstDayOfWeek.Saturday) = YekShamb Then
-                                    jCell = Anasor.IndexOf("#" & rasta.Month & "/" & rasta.Day & "/" & rasta.Year & "#")
+                            For Each tarikh As Date In From t As Integer In Enumerable.Range(0, (TaPayan - ys).Days + 1) Select ys.AddDays(t)
+                                If Weekday(tarikh, FirstDayOfWeek.Saturday) = RoozHaftehShoro Then
+                                    jCell = Anasor.IndexOf("#" & tarikh.Month & "/" & tarikh.Day & "/" & tarikh.Year & "#")
                                     If jCell <> -1 Then : iTaghvim(jCell).Payam = True : End If
                                 End If
                             Next
@@ -357,14 +357,14 @@ Public Property NamayeshRoozHayTatyl As Boolean
         GC.Collect()
     End Sub
 
-    Private Sub MohasebehYadavariTamamRoozHarRoozEdamehDar(ByRef xmlYadariha As XDocument, ByVal KPaeayn As Date)
+    Private Sub MohasebehYadavariTamamRoozHarRoozEdamehDar(ByRef xmlYadavariha As XDocument, ByVal KPaeayn As Date)
         Dim jCell As Byte
         Dim YadavariAsli As IEnumerable(Of XElement)
-        YadavariAsli = From keyword In xmlYadariha.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
+        YadavariAsli = From keyword In xmlYadavariha.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
                    Order By CType(keyword.Elements(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")).Value, Date) Ascending _
                    Where KPaeayn >= CType(keyword.Elements(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")).Value, Date) And KPaeayn <= CType(keyword.Elements(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")).Value, Date) And CType(keyword.Elements(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Double) = 1 And CType(keyword.Elements(XName.Get("TamamRooz", "http://tempuri.org/Yadavariha.xsd")).Value, Boolean)
         ' The new TarikhShoro value lives only in the XDocument loaded for this rebuild; the file
-        ' is loaded again on every call. Because the query is deferred, the loop at 411
+        ' is loaded again on every call. Because the query is deferred, the loop below
         ' re-evaluates it, and clamped items still pass since KPaeayn >= KPaeayn.
         For Each element As XElement In YadavariAsli
             If CType(element.Elements(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")).Value, Date) < KPaeayn Then
@@ -430,49 +430,49 @@ Public Property NamayeshRoozHayTatyl As Boolean
         ' styles are tested because rooz_Unchecked restores the plain ones.
         Try
             If rb.Style Is FindResource("RadioButtonStyleOver") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleSelected")
+                rb.Style = FindResource("RadioButtonStyleSelected")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleOverEffect") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleSelected")
+                rb.Style = FindResource("RadioButtonStyleSelected")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleOverTatyl") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleSelectedTatyl")
+                rb.Style = FindResource("RadioButtonStyleSelectedTatyl")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleOverTatylEffect") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleSelectedTatyl")
+                rb.Style = FindResource("RadioButtonStyleSelectedTatyl")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleEmroozOver") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleEmroozSelected")
+                rb.Style = FindResource("RadioButtonStyleEmroozSelected")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleEmroozOverEffect") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleEmroozSelected")
+                rb.Style = FindResource("RadioButtonStyleEmroozSelected")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleEmroozOverTatyl") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleSelectedTatyl")
+                rb.Style = FindResource("RadioButtonStyleSelectedTatyl")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleEmroozOverTatylEffect") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleSelectedTatyl")
+                rb.Style = FindResource("RadioButtonStyleSelectedTatyl")
             End If
         Catch ex As Exception
         End Try
@@ -486,23 +486,23 @@ Public Property NamayeshRoozHayTatyl As Boolean
             If rb.Style Is FindResource("RadioButtonStyleSelected") Then
                 If rb.Tag = Now.Date Then
                 Else
-                    CType(sender, RadioButton).Style = FindResource("RadioButtonStyleOver")
+                    rb.Style = FindResource("RadioButtonStyleOver")
                 End If
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleEmroozSelected") Then
-                CType(sender, RadioButton).Style = FindResource("RadioButtonStyleEmroozOver")
+                rb.Style = FindResource("RadioButtonStyleEmroozOver")
             End If
         Catch ex As Exception
         End Try
         Try
             If rb.Style Is FindResource("RadioButtonStyleSelectedTatyl") Then
                 If rb.Tag = Now.Date Then
-                    CType(sender, RadioButton).Style = FindResource("RadioButtonStyleEmroozOverTatyl")
+                    rb.Style = FindResource("RadioButtonStyleEmroozOverTatyl")
                 Else
-                    CType(sender, RadioButton).Style = FindResource("RadioButtonStyleOverTatyl")
+                    rb.Style = FindResource("RadioButtonStyleOverTatyl")
                 End If
             End If
         Catch ex As Exception
@@ -677,7 +677,7 @@ Public Property NamayeshRoozHayTatyl As Boolean
 #Region "Mahha"
     ''' <summary>
     ''' There are 12 month buttons; index i sits at row i \ 4, column i Mod 4, and Tag is the month
-    ''' number 1 to 12. Focusing month m at 742 checks it and raises TarikhTaghirKard.
+    ''' number 1 to 12. Focusing month m below checks it and raises TarikhTaghirKard.
     ''' </summary>
     Private Sub AmadehSaziMahHa(Optional ByVal m As Byte = 0)
         Dim rb As RadioButton
