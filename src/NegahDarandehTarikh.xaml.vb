@@ -45,12 +45,12 @@ Public Class NegahDarandehTarikh
 
         ' The calendar sits in the drop-down item's template, so the template is applied here to
         ' reach it and join its handlers once.
-        Dim boro As ComboBoxItem = ComboBox1.Items(0)
-        boro.ApplyTemplate()
-        Dim nb As MinCal = boro.Template.FindName("minCalNegah", boro)
-        AddHandler nb.Loaded, AddressOf minCalNegah_Loaded
-        AddHandler nb.TarikhTaghirKard, AddressOf minCalNegah_TarikhTaghirKard
-        AddHandler nb.RoozClickShod, AddressOf minCalNegah_RoozClickShod
+        Dim itemTaghvimKoochak As ComboBoxItem = ComboBox1.Items(0)
+        itemTaghvimKoochak.ApplyTemplate()
+        Dim taghvimKoochak As MinCal = itemTaghvimKoochak.Template.FindName("minCalNegah", itemTaghvimKoochak)
+        AddHandler taghvimKoochak.Loaded, AddressOf minCalNegah_Loaded
+        AddHandler taghvimKoochak.TarikhTaghirKard, AddressOf minCalNegah_TarikhTaghirKard
+        AddHandler taghvimKoochak.RoozClickShod, AddressOf minCalNegah_RoozClickShod
     End Sub
 
     ''' <summary>
@@ -78,7 +78,7 @@ Public Class NegahDarandehTarikh
         ' Months run 1 to 12 while NamMahHayShamsi is indexed from 0, so month 1 reads entry 0.
         DirectCast(ComboBox1.Template.FindName("btnMah", ComboBox1), Button).Content = NamMahHayShamsi(MahEntekhaby - 1)
         DirectCast(ComboBox1.Template.FindName("btnSal", ComboBox1), Button).Content = SalEntekhaby.ToString
-        ' In the shown code the event is raised only here, on a change made in the calendar, not
+        ' The event is raised only here, on a change made in the calendar, not
         ' on keyboard, wheel or BoroeBeTarikh changes.
         RaiseEvent TarikhTaghirKard(SalEntekhaby, MahEntekhaby, RoozEntekhaby)
     End Sub
@@ -262,10 +262,10 @@ Public Class NegahDarandehTarikh
 
     Private Sub txtBoroBeEmrooz_MouseLeftButtonDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
         ' Moves the calendar to today without closing the drop-down or changing the picked date.
-        Dim boro As ComboBoxItem = ComboBox1.Items(0)
-        Dim nb As MinCal = boro.Template.FindName("minCalNegah", boro)
-        nb.SalEntekhaby = SalJary : nb.MahEntekhaby = CByte(MahJary) : nb.RoozEntekhaby = CByte(RoozJary)
-        nb.BoroBeSafhehy(MinCal.SafheH.RoozHa)
+        Dim itemTaghvimKoochak As ComboBoxItem = ComboBox1.Items(0)
+        Dim taghvimKoochak As MinCal = itemTaghvimKoochak.Template.FindName("minCalNegah", itemTaghvimKoochak)
+        taghvimKoochak.SalEntekhaby = SalJary : taghvimKoochak.MahEntekhaby = CByte(MahJary) : taghvimKoochak.RoozEntekhaby = CByte(RoozJary)
+        taghvimKoochak.BoroBeSafhehy(MinCal.SafheH.RoozHa)
     End Sub
 
     Private Sub txtBoroBeEmrooz_MouseLeftButtonUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
