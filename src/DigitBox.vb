@@ -38,7 +38,7 @@ Public Class DigitBox
     ''' number checks read; the pages' TextChanged handlers then see the converted text.
     ''' </summary>
     Protected Overrides Sub OnTextChanged(ByVal e As TextChangedEventArgs)
-        Dim latin As String = AdadFasToFa(Text)
+        Dim latin As String = AdadFaToLatin(Text)
         If latin <> Text Then
             Dim c As Integer = CaretIndex
             Text = latin

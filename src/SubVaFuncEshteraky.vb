@@ -107,8 +107,8 @@ Module SubVaFuncEshteraky
             Case False
 
                 Try
-                    Dim enCulturet As CultureInfo = New CultureInfo("en-US")
-                    InputLanguageManager.Current.CurrentInputLanguage = enCulturet
+                    Dim enCulture As CultureInfo = New CultureInfo("en-US")
+                    InputLanguageManager.Current.CurrentInputLanguage = enCulture
                 Catch ex As Exception
                 End Try
 
@@ -120,7 +120,7 @@ Module SubVaFuncEshteraky
     ''' Only the Persian digit forms listed are mapped to ASCII; every other character is returned
     ''' unchanged.
     ''' </summary>
-    Function AdadFasToFa(ByVal a As String) As String
+    Function AdadFaToLatin(ByVal a As String) As String
         a = a.Replace("۰", "0")
         a = a.Replace("۱", "1")
         a = a.Replace("۲", "2")
@@ -201,14 +201,14 @@ Module SubVaFuncEshteraky
                 ' "5/3".
                 If My.Settings.TarikhTatyliMiladi.Contains(mDate.Day & "/" & mDate.Month) Then
                     a = True
-                    GoTo FixerAgheyrYab
+                    GoTo PayanBarresy
                 End If
             End If
 
             If My.Settings.TarikhTatyliShamsi IsNot Nothing Then
                 If My.Settings.TarikhTatyliShamsi.Contains(TaghvimShamsi.Shamsi.GetDayOfMonth(mDate) & "/" & TaghvimShamsi.Shamsi.GetMonth(mDate)) Then
                     a = True
-                    GoTo FixerAgheyrYab
+                    GoTo PayanBarresy
                 End If
             End If
 
@@ -222,7 +222,7 @@ Module SubVaFuncEshteraky
 
             End If
         End If
-FixerAgheyrYab:
+PayanBarresy:
         oGhamary = Nothing
 
 

@@ -123,11 +123,11 @@ Partial Public Class HesabgarHa
         ' results. Or evaluates every operand.
         If txtSal.Text = Nothing Or txtMah.Text = Nothing Or txtRooz.Text = Nothing Or Me.txtSal.Text.Length < 4 Then Exit Sub
 
-        ' The boxes are overwritten with AdadFasToFa's result, and CInt and CByte then parse that
+        ' The boxes are overwritten with AdadFaToLatin's result, and CInt and CByte then parse that
         ' text.
-        Me.txtSal.Text = AdadFasToFa(Me.txtSal.Text)
-        Me.txtMah.Text = AdadFasToFa(Me.txtMah.Text)
-        Me.txtRooz.Text = AdadFasToFa(Me.txtRooz.Text)
+        Me.txtSal.Text = AdadFaToLatin(Me.txtSal.Text)
+        Me.txtMah.Text = AdadFaToLatin(Me.txtMah.Text)
+        Me.txtRooz.Text = AdadFaToLatin(Me.txtRooz.Text)
 
         ' Codes 0 to 3 stand for Solar Hijri, Gregorian, lunar Hijri and Hebrew, and TabdilTarikh
         ' uses the same codes.
@@ -269,7 +269,7 @@ Partial Public Class HesabgarHa
             txtbNatijehRoozShomar.Text = "ابتدا تعداد مورد نظر را وارد کنید ."
             Exit Sub
         End If
-        txtEzafehKam.Text = AdadFasToFa(txtEzafehKam.Text)
+        txtEzafehKam.Text = AdadFaToLatin(txtEzafehKam.Text)
 
         Dim ZarDar As SByte = 1, MabnayMohasebeh As Byte, dVorody As Date, Tedad As Integer
         If rKam.IsChecked Then ZarDar = -1
@@ -504,7 +504,7 @@ nextcount:
             Exit Sub
         End If
 
-        txtTedadRoozKari.Text = AdadFasToFa(txtTedadRoozKari.Text)
+        txtTedadRoozKari.Text = AdadFaToLatin(txtTedadRoozKari.Text)
 
         ' This rejects counts too large for an Integer before the text is converted to the Integer
         ' parameter below.

@@ -13,11 +13,11 @@ Public Class DaftarTelephoneTests
         Assert.Equal(expected, SubVaFuncEshteraky.MobileMotabar(mob))
     End Sub
 
-    ' A mobile typed with Persian digits becomes valid once AdadFasToFa maps them; other
+    ' A mobile typed with Persian digits becomes valid once AdadFaToLatin maps them; other
     ' characters pass through unchanged.
     <Fact>
-    Public Sub AdadFasToFaMapsPersianDigitsOnly()
-        Assert.Equal("09121234567", SubVaFuncEshteraky.MobileMotabar(SubVaFuncEshteraky.AdadFasToFa("۰۹۱۲۱۲۳۴۵۶۷")))
-        Assert.Equal("1403/07-ab", SubVaFuncEshteraky.AdadFasToFa("۱۴۰۳/۰۷-ab"))
+    Public Sub AdadFaToLatinMapsPersianDigitsOnly()
+        Assert.Equal("09121234567", SubVaFuncEshteraky.MobileMotabar(SubVaFuncEshteraky.AdadFaToLatin("۰۹۱۲۱۲۳۴۵۶۷")))
+        Assert.Equal("1403/07-ab", SubVaFuncEshteraky.AdadFaToLatin("۱۴۰۳/۰۷-ab"))
     End Sub
 End Class
