@@ -42,10 +42,10 @@ Public Class TaskTray
             AddHandler mizKetab.Closed, AddressOf Me.WindowAbyat_Closed
         Else
             If My.Settings.PinMinCal = True Then
-                Dim miNam As New wMinCal
-                AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-                AddHandler miNam.Closed, AddressOf Me.Window_Closed
-                miNam.Show()
+                Dim taghvimKoochak As New wMinCal
+                AddHandler taghvimKoochak.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                AddHandler taghvimKoochak.Closed, AddressOf Me.Window_Closed
+                taghvimKoochak.Show()
             End If
         End If
 
@@ -86,11 +86,11 @@ Public Class TaskTray
         NamyeshOwghatSharee()
 
         If My.Settings.PinMinCal = True Then
-            Dim miNam As wMinCal = Nothing
+            Dim taghvimKoochak As wMinCal = Nothing
             For Each v As Window In System.Windows.Application.Current.Windows
                 If v.ToString().Contains("wMinCal") Then
-                    miNam = CType(v, wMinCal)
-                    miNam.RefreshMinCal()
+                    taghvimKoochak = CType(v, wMinCal)
+                    taghvimKoochak.RefreshMinCal()
                     Exit For
                 End If
             Next
@@ -108,11 +108,11 @@ Public Class TaskTray
             Case PowerModes.Resume
                 'در صورت بازگشت از حالت صبر سیستم
                 If My.Settings.PinMinCal = True Then
-                    Dim miNam As wMinCal = Nothing
+                    Dim taghvimKoochak As wMinCal = Nothing
                     For Each v As Window In System.Windows.Application.Current.Windows
                         If v.ToString().Contains("wMinCal") Then
-                            miNam = CType(v, wMinCal)
-                            miNam.RefreshMinCal()
+                            taghvimKoochak = CType(v, wMinCal)
+                            taghvimKoochak.RefreshMinCal()
                             Exit For
                         End If
                     Next
@@ -620,23 +620,23 @@ Public Class TaskTray
             If e.Button = MouseButtons.Left Then
 
                 ' If no wMinCal is open, one is constructed and wired here and then shown.
-                Dim miNam As wMinCal = Nothing
+                Dim taghvimKoochak As wMinCal = Nothing
 
 
                 For Each v As Window In System.Windows.Application.Current.Windows
                     If v.ToString.Contains("wMinCal") Then
-                        miNam = CType(v, wMinCal)
+                        taghvimKoochak = CType(v, wMinCal)
                         Exit For
                     End If
                 Next v
 
-                If miNam Is Nothing Then
-                    miNam = New wMinCal
-                    AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-                    AddHandler miNam.Closed, AddressOf Me.Window_Closed
+                If taghvimKoochak Is Nothing Then
+                    taghvimKoochak = New wMinCal
+                    AddHandler taghvimKoochak.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                    AddHandler taghvimKoochak.Closed, AddressOf Me.Window_Closed
                 End If
-                miNam.Show()
-                miNam.Activate()
+                taghvimKoochak.Show()
+                taghvimKoochak.Activate()
             End If
         Catch ex As Exception
 
@@ -781,20 +781,20 @@ Public Class TaskTray
 
         ' This restores the pinned mini calendar that was not opened while the book window was up.
         If My.Settings.PinMinCal = True Then
-            Dim miNam As wMinCal = Nothing
+            Dim taghvimKoochak As wMinCal = Nothing
             For Each v As Window In System.Windows.Application.Current.Windows
                 If v.ToString().Contains("wMinCal") Then
-                    miNam = CType(v, wMinCal)
+                    taghvimKoochak = CType(v, wMinCal)
                     Exit For
                 End If
             Next
 
-            If miNam Is Nothing Then
-                miNam = New wMinCal
-                AddHandler miNam.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
-                AddHandler miNam.Closed, AddressOf Me.Window_Closed
+            If taghvimKoochak Is Nothing Then
+                taghvimKoochak = New wMinCal
+                AddHandler taghvimKoochak.NamyeshSafhehAsli, AddressOf NamyeshSafhehAsli
+                AddHandler taghvimKoochak.Closed, AddressOf Me.Window_Closed
             End If
-            miNam.Show()
+            taghvimKoochak.Show()
 
         End If
 
@@ -825,11 +825,11 @@ Public Class TaskTray
         If (Now.Hour = 0 AndAlso Now.Minute = 0) Or (Now.Hour = 0 AndAlso Now.Minute = 1) Then
 
             If My.Settings.PinMinCal = True Then
-                Dim miNam As wMinCal = Nothing
+                Dim taghvimKoochak As wMinCal = Nothing
                 For Each v As Window In System.Windows.Application.Current.Windows
                     If v.ToString().Contains("wMinCal") Then
-                        miNam = CType(v, wMinCal)
-                        miNam.RefreshMinCal()
+                        taghvimKoochak = CType(v, wMinCal)
+                        taghvimKoochak.RefreshMinCal()
                         Exit For
                     End If
                 Next
