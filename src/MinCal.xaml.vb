@@ -621,11 +621,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
     Private Sub BoroBeMahGhably(Optional ByVal r As Byte = 1)
         ' Day-page navigation stays between 1300/1 and 1499/12; at a bound it returns without
         ' rebuilding.
-        If SalEntekhaby = 1300 And MahEntekhaby = 1 Then
+        If SalEntekhaby = TaghvimShamsi.KaranPaeinSalShamsi And MahEntekhaby = 1 Then
             btnBaady.IsEnabled = False
             Return
         Else
-            If SalEntekhaby < 1300 Then
+            If SalEntekhaby < TaghvimShamsi.KaranPaeinSalShamsi Then
                 btnBaady.IsEnabled = False
                 Return
             Else
@@ -643,11 +643,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
     End Sub
 
     Private Sub BoroBeMahBaady(Optional ByVal r As Byte = 1)
-        If SalEntekhaby = 1499 And MahEntekhaby = 12 Then
+        If SalEntekhaby = TaghvimShamsi.KaranBalaSalShamsi And MahEntekhaby = 12 Then
             btnGhably.IsEnabled = False
             Return
         Else
-            If SalEntekhaby > 1499 Then
+            If SalEntekhaby > TaghvimShamsi.KaranBalaSalShamsi Then
                 btnGhably.IsEnabled = False
                 Return
             Else
@@ -874,11 +874,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
 
     Private Sub BoroBeMahHaBaad(ByVal m As Byte)
         ' On the month page, forward moves stop at year 1499 and backward moves at year 1300.
-        If SalEntekhaby = 1499 Then
+        If SalEntekhaby = TaghvimShamsi.KaranBalaSalShamsi Then
             btnGhably.IsEnabled = False
             Return
         Else
-            If SalEntekhaby > 1499 Then
+            If SalEntekhaby > TaghvimShamsi.KaranBalaSalShamsi Then
                 btnGhably.IsEnabled = False
                 Return
             Else
@@ -891,11 +891,11 @@ Public Property NamayeshRoozHayTatyl As Boolean
     End Sub
 
     Private Sub BorobeMahHaQabl(ByVal m As Byte)
-        If SalEntekhaby = 1300 Then
+        If SalEntekhaby = TaghvimShamsi.KaranPaeinSalShamsi Then
             btnBaady.IsEnabled = False
             Return
         Else
-            If SalEntekhaby < 1300 Then
+            If SalEntekhaby < TaghvimShamsi.KaranPaeinSalShamsi Then
                 btnBaady.IsEnabled = False
                 Return
             Else
@@ -993,7 +993,7 @@ Public Property NamayeshRoozHayTatyl As Boolean
             rb.Content = SalHa.ToString
             ' Years outside 1300 to 1499 are still created, so child indexes stay 0 to 11, but
             ' they are collapsed.
-            If SalHa < 1300 Or SalHa > 1499S Then
+            If SalHa < TaghvimShamsi.KaranPaeinSalShamsi Or SalHa > TaghvimShamsi.KaranBalaSalShamsi Then
                 rb.Visibility = Windows.Visibility.Collapsed
             End If
             rb.FlowDirection = FlowDirection.RightToLeft
@@ -1139,7 +1139,7 @@ Public Property NamayeshRoozHayTatyl As Boolean
     End Sub
 
     Private Sub BoroBeSalhaBaad(ByVal s As Integer)
-        If s > 1499 Then
+        If s > TaghvimShamsi.KaranBalaSalShamsi Then
             Return
         Else
             Call AmadehSaziSalHa(s)
@@ -1147,7 +1147,7 @@ Public Property NamayeshRoozHayTatyl As Boolean
     End Sub
 
     Private Sub BoroBeSalhaQabl(ByVal s As Integer)
-        If s < 1300 Then
+        If s < TaghvimShamsi.KaranPaeinSalShamsi Then
             Return
         Else
             Call AmadehSaziSalHa(s)

@@ -173,7 +173,7 @@ Public Class NegahDarandehTarikh
                 SalEntekhaby -= 1
                 ' Years are kept in 1300 to 1499: stepping back from 1300 wraps to 1499, and
                 ' forward from 1499 wraps to 1300.
-                If SalEntekhaby = 1299 Then SalEntekhaby = 1499
+                If SalEntekhaby = 1299 Then SalEntekhaby = KaranBalaSalShamsi
                 BarresySehatTarikh(SalEntekhaby, MahEntekhaby, RoozEntekhaby)
                 DirectCast(sender, Button).Content = SalEntekhaby
                 DirectCast(ComboBox1.Template.FindName("btnChandom", ComboBox1), Button).Content = RoozEntekhaby
@@ -184,7 +184,7 @@ Public Class NegahDarandehTarikh
 
             Case Key.Down
                 SalEntekhaby += 1
-                If SalEntekhaby > 1499 Then SalEntekhaby = 1300
+                If SalEntekhaby > KaranBalaSalShamsi Then SalEntekhaby = KaranPaeinSalShamsi
                 BarresySehatTarikh(SalEntekhaby, MahEntekhaby, RoozEntekhaby)
                 DirectCast(sender, Button).Content = SalEntekhaby
                 DirectCast(ComboBox1.Template.FindName("btnChandom", ComboBox1), Button).Content = RoozEntekhaby
@@ -241,14 +241,14 @@ Public Class NegahDarandehTarikh
         If ComboBox1.IsDropDownOpen Then Exit Sub
         If e.Delta < 1 Then
             SalEntekhaby += 1
-            If SalEntekhaby > 1499 Then SalEntekhaby = 1300
+            If SalEntekhaby > KaranBalaSalShamsi Then SalEntekhaby = KaranPaeinSalShamsi
             BarresySehatTarikh(SalEntekhaby, MahEntekhaby, RoozEntekhaby)
             DirectCast(sender, Button).Content = SalEntekhaby
             DirectCast(ComboBox1.Template.FindName("btnChandom", ComboBox1), Button).Content = RoozEntekhaby
             DirectCast(ComboBox1.Template.FindName("txtbChandShanbeh", ComboBox1), TextBlock).Text = NamRoozhayHafteh(Weekday(ShamsiToMiladi(SalEntekhaby, MahEntekhaby, RoozEntekhaby), FirstDayOfWeek.Saturday) - 1)
         ElseIf e.Delta > 1 Then
             SalEntekhaby -= 1
-            If SalEntekhaby = 1299 Then SalEntekhaby = 1499
+            If SalEntekhaby = 1299 Then SalEntekhaby = KaranBalaSalShamsi
             BarresySehatTarikh(SalEntekhaby, MahEntekhaby, RoozEntekhaby)
             DirectCast(sender, Button).Content = SalEntekhaby
             DirectCast(ComboBox1.Template.FindName("btnChandom", ComboBox1), Button).Content = RoozEntekhaby
