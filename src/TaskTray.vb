@@ -867,9 +867,9 @@ Public Class TaskTray
                 ' The path is relative to the working folder (the program's folder), not FileManKojast.
                 Dim xmlDocTempKetab As XDocument = XDocument.Load(".\KetabKhaneh\" & My.Settings.KetabHayEntekhaby(KodamKetab - 1) & ".xml")
 
-                Dim matn = From elm In xmlDocTempKetab.Descendants("{http://tempuri.org/Ketab.xsd}Item") Select m = elm.@Matn
+                Dim matn = From elm In xmlDocTempKetab.Descendants(TavabeKetab.NamespaceKetab & "Item") Select m = elm.@Matn
 
-                Dim EtelaatKetab = From elm In xmlDocTempKetab.Descendants("{http://tempuri.org/Ketab.xsd}Info") Select elm
+                Dim EtelaatKetab = From elm In xmlDocTempKetab.Descendants(TavabeKetab.NamespaceKetab & "Info") Select elm
 
 
                 If KodamRooz = 0 Then
