@@ -142,8 +142,7 @@ Module SubVaFuncEshteraky
         Dim encoder As New PngBitmapEncoder()
         encoder.Frames.Add(BitmapFrame.Create(bi))
         encoder.Save(ms)
-        Dim bytess As Byte() = ms.ToArray()
-        Return System.Convert.ToBase64String(bytess)
+        Return System.Convert.ToBase64String(ms.ToArray())
     End Function
 
     Function StringToBitmap(ByVal str64 As String) As BitmapImage
@@ -446,8 +445,7 @@ PayanBarresy:
         Dim XFehrEntezar = From elm In XDocFehrestEntezar...<FehrestEntezar.xsd:ItemEntezar>
          Where elm.@IDYadavari = IDYadavari
 
-        Dim Count As Integer = XFehrEntezar.Count
-        If Count > 0 Then
+        If XFehrEntezar.Count > 0 Then
             ' Only the first queued entry for this reminder is removed, even if there are several.
             XFehrEntezar.FirstOrDefault.Remove()
         End If
