@@ -107,8 +107,8 @@ Module SubVaFuncEshteraky
             Case False
 
                 Try
-                    Dim enCulturet As CultureInfo = New CultureInfo("en-US")
-                    InputLanguageManager.Current.CurrentInputLanguage = enCulturet
+                    Dim enCulture As CultureInfo = New CultureInfo("en-US")
+                    InputLanguageManager.Current.CurrentInputLanguage = enCulture
                 Catch ex As Exception
                 End Try
 
@@ -120,7 +120,7 @@ Module SubVaFuncEshteraky
     ''' Only the Persian digit forms listed are mapped to ASCII; every other character is returned
     ''' unchanged.
     ''' </summary>
-    Function AdadFasToFa(ByVal a As String) As String
+    Function AdadFaToLatin(ByVal a As String) As String
         a = a.Replace("۰", "0")
         a = a.Replace("۱", "1")
         a = a.Replace("۲", "2")
@@ -142,8 +142,7 @@ Module SubVaFuncEshteraky
         Dim encoder As New PngBitmapEncoder()
         encoder.Frames.Add(BitmapFrame.Create(bi))
         encoder.Save(ms)
-        Dim bytess As Byte() = ms.ToArray()
-        Return System.Convert.ToBase64String(bytess)
+        Return System.Convert.ToBase64String(ms.ToArray())
     End Function
 
     Function StringToBitmap(ByVal str64 As String) As BitmapImage
@@ -201,14 +200,14 @@ Module SubVaFuncEshteraky
                 ' "5/3".
                 If My.Settings.TarikhTatyliMiladi.Contains(mDate.Day & "/" & mDate.Month) Then
                     a = True
-                    GoTo FixerAgheyrYab
+                    GoTo PayanBarresy
                 End If
             End If
 
             If My.Settings.TarikhTatyliShamsi IsNot Nothing Then
                 If My.Settings.TarikhTatyliShamsi.Contains(TaghvimShamsi.Shamsi.GetDayOfMonth(mDate) & "/" & TaghvimShamsi.Shamsi.GetMonth(mDate)) Then
                     a = True
-                    GoTo FixerAgheyrYab
+                    GoTo PayanBarresy
                 End If
             End If
 
@@ -222,7 +221,7 @@ Module SubVaFuncEshteraky
 
             End If
         End If
-FixerAgheyrYab:
+PayanBarresy:
         oGhamary = Nothing
 
 
@@ -446,8 +445,7 @@ FixerAgheyrYab:
         Dim XFehrEntezar = From elm In XDocFehrestEntezar...<FehrestEntezar.xsd:ItemEntezar>
          Where elm.@IDYadavari = IDYadavari
 
-        Dim Count As Integer = XFehrEntezar.Count
-        If Count > 0 Then
+        If XFehrEntezar.Count > 0 Then
             ' Only the first queued entry for this reminder is removed, even if there are several.
             XFehrEntezar.FirstOrDefault.Remove()
         End If
