@@ -214,7 +214,7 @@ Partial Public Class TaghvimMahaneh
         MohasebehRokhdadhayMah(s, m)
         TarikhJari = Nothing
         Dim objGhamary As Ghamary = New Ghamary
-        Dim RangeMiladi As String = Nothing, RangeQamari As String = Nothing
+        Dim RangeHijri As String = Nothing, RangeMiladi As String = Nothing
         For i As Integer = 0 To 41
             ' Each of rooz, rShamsi, rMiladi, rHijri, Bishtar and rect must exist in the markup
             ' for every index 0 to 41, or the cast yields Nothing and the member access throws.
@@ -246,28 +246,28 @@ Partial Public Class TaghvimMahaneh
             ' Only current-month cells feed the title ranges; each month:year pair is appended
             ' once, joined with "-", such as "9:1445-10:1445".
             If Me.iTaghvim(i).GheyrJary = False Then
-                If RangeMiladi = Nothing Then
-                    RangeMiladi = objGhamary.GetMonth(Me.iTaghvim(i).TarikhRooz) & ":" & objGhamary.GetYear(Me.iTaghvim(i).TarikhRooz)
+                If RangeHijri = Nothing Then
+                    RangeHijri = objGhamary.GetMonth(Me.iTaghvim(i).TarikhRooz) & ":" & objGhamary.GetYear(Me.iTaghvim(i).TarikhRooz)
                 Else
-                    If RangeMiladi.Contains(objGhamary.GetMonth(Me.iTaghvim(i).TarikhRooz) & ":" & objGhamary.GetYear(Me.iTaghvim(i).TarikhRooz)) = False Then
-                        RangeMiladi &= "-" & objGhamary.GetMonth(Me.iTaghvim(i).TarikhRooz) & ":" & objGhamary.GetYear(Me.iTaghvim(i).TarikhRooz)
+                    If RangeHijri.Contains(objGhamary.GetMonth(Me.iTaghvim(i).TarikhRooz) & ":" & objGhamary.GetYear(Me.iTaghvim(i).TarikhRooz)) = False Then
+                        RangeHijri &= "-" & objGhamary.GetMonth(Me.iTaghvim(i).TarikhRooz) & ":" & objGhamary.GetYear(Me.iTaghvim(i).TarikhRooz)
                     End If
                 End If
-                If RangeQamari = Nothing Then
-                    RangeQamari = CDate(Me.iTaghvim(i).TarikhRooz).Month & ":" & CDate(Me.iTaghvim(i).TarikhRooz).Year
+                If RangeMiladi = Nothing Then
+                    RangeMiladi = CDate(Me.iTaghvim(i).TarikhRooz).Month & ":" & CDate(Me.iTaghvim(i).TarikhRooz).Year
                 Else
-                    If RangeQamari.Contains(CDate(Me.iTaghvim(i).TarikhRooz).Month & ":" & CDate(Me.iTaghvim(i).TarikhRooz).Year) = False Then
-                        RangeQamari &= "-" & CDate(Me.iTaghvim(i).TarikhRooz).Month & ":" & CDate(Me.iTaghvim(i).TarikhRooz).Year
+                    If RangeMiladi.Contains(CDate(Me.iTaghvim(i).TarikhRooz).Month & ":" & CDate(Me.iTaghvim(i).TarikhRooz).Year) = False Then
+                        RangeMiladi &= "-" & CDate(Me.iTaghvim(i).TarikhRooz).Month & ":" & CDate(Me.iTaghvim(i).TarikhRooz).Year
                     End If
                 End If
             End If
         Next
         ' MahEntekhaby is 1-based, while NamMahHayShamsi is indexed from 0.
         Me.tbMahVaSal.Text = String.Format("{0} ماه {1}", TaghvimShamsi.NamMahHayShamsi(Me.MahEntekhaby - 1), Me.SalEntekhaby)
-        Me.tbMahVaSal.ToolTip = String.Format("{0} - {1}", SubVaFunctionEshterakyBaynTaghvimHa.NevshtanSalVaMahBalayTaghvim(RangeMiladi, True),
-                                                            SubVaFunctionEshterakyBaynTaghvimHa.NevshtanSalVaMahBalayTaghvim(RangeQamari, False))
+        Me.tbMahVaSal.ToolTip = String.Format("{0} - {1}", SubVaFunctionEshterakyBaynTaghvimHa.NevshtanSalVaMahBalayTaghvim(RangeHijri, True),
+                                                            SubVaFunctionEshterakyBaynTaghvimHa.NevshtanSalVaMahBalayTaghvim(RangeMiladi, False))
+        RangeHijri = Nothing
         RangeMiladi = Nothing
-        RangeQamari = Nothing
         ' The title takes the highlight colour only while the shown month is today's solar month.
         If Me.MahEntekhaby = TaghvimShamsi.MahJary AndAlso Me.SalEntekhaby = TaghvimShamsi.SalJary Then
             Me.tbMahVaSal.Foreground = New SolidColorBrush(Me.RangOnvanMahJary)

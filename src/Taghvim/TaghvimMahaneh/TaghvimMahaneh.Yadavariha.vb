@@ -20,7 +20,7 @@ Partial Public Class TaghvimMahaneh
     Private Sub MohasebehYadavariHayMah(ByVal s As Integer, ByVal m As Integer, ByVal KPaeayn As DateTime)
 
         Dim tarikhFeli As DateTime = KPaeayn
-        Dim ksddmk = XDocument.Load(SubVaFuncEshteraky.FileManKojast & "\Yadavariha\Yadavariha.xml")
+        Dim xmlYadavariha = XDocument.Load(SubVaFuncEshteraky.FileManKojast & "\Yadavariha\Yadavariha.xml")
 
 
 
@@ -31,7 +31,7 @@ Partial Public Class TaghvimMahaneh
         ' passes the "<=" tests.
         Dim tarikhPayan2 As New DateTime(tarikhPayan.Year, tarikhPayan.Month, tarikhPayan.Day, 23, 59, 59)
 
-        SakhtBtnTamamRoozHarRoozEdamehDar(ksddmk, tarikhFeli)
+        SakhtBtnTamamRoozHarRoozEdamehDar(xmlYadavariha, tarikhFeli)
 
         Dim styleYadavari = CType(Me.FindResource("btnRokhdadYadavariMahaneh"), Style)
 
@@ -42,7 +42,7 @@ Partial Public Class TaghvimMahaneh
         ' SakhtBtnBedoonTekrarEdamehDar and once in the loop below. Sorting by start date means
         ' earlier reminders take a day's two visible slots first. One-off and daily reminders that
         ' start on the grid pass, and daily ones that started before it and still run.
-        Dim qTekrarSefr = From r In ksddmk.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
+        Dim qTekrarSefr = From r In xmlYadavariha.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
             Order By CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) _
         Where CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Byte) <= 1 _
         AndAlso CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) <= tarikhPayan2 _
@@ -209,7 +209,7 @@ Partial Public Class TaghvimMahaneh
 
         ' Only the end date is filtered here. Each case below checks the start date in its own
         ' way.
-        Dim qHarAsbooe = From r In ksddmk.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
+        Dim qHarAsbooe = From r In xmlYadavariha.Descendants(XName.Get("Item", "http://tempuri.org/Yadavariha.xsd")) _
                     Order By CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) _
         Where CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value, Byte) >= 2 _
         AndAlso CType(r.Element(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli
@@ -243,11 +243,11 @@ Partial Public Class TaghvimMahaneh
                                    Enumerable.Range(0, ((TarikhPayanAsbooei.Date - TarikhShoroAsbooei.Date).Days + 1)) _
                             Select TarikhShoroAsbooei.AddDays(r)
 
-                        For Each King In queryAsbooei
+                        For Each rooz In queryAsbooei
                             ' Only days on the same weekday as the first occurrence are placed.
-                            If Weekday(King, Microsoft.VisualBasic.FirstDayOfWeek.Saturday) = RooziAzHaftee Then
+                            If Weekday(rooz, Microsoft.VisualBasic.FirstDayOfWeek.Saturday) = RooziAzHaftee Then
 
-                                indexOfDate = InitialTargetArray.IndexOf("#" & King.Month & "/" & King.Day & "/" & King.Year & "#")
+                                indexOfDate = InitialTargetArray.IndexOf("#" & rooz.Month & "/" & rooz.Day & "/" & rooz.Year & "#")
 
                                 If indexOfDate <> -1 Then
                                     'Agar Roozaye 2 Radife Yadavari Nashod inja Pas637 nemikonim
@@ -430,7 +430,7 @@ Partial Public Class TaghvimMahaneh
         InitialTargetArray = Nothing
         tarikhPayan2 = Nothing
         qTekrarSefr = Nothing
-        ksddmk = Nothing
+        xmlYadavariha = Nothing
 
 
         ' This forces a full collection every time the month's reminders are rebuilt.
