@@ -434,9 +434,9 @@ Partial Public Class SabtBarnamehKari
 		Dim rooz As Integer = cmbRoozShoro.SelectedIndex + 1
 		' Year item index 0 stands for year 1300. The month handler reads the year from Text
 		' instead.
-		Call PorKardanRoozMah(cmbSalShoro.SelectedIndex + 1300, cmbMahShoro.SelectedIndex + 1, cmbRoozShoro)
-		If rooz > Shamsi.GetDaysInMonth(cmbSalShoro.SelectedIndex + 1300, cmbMahShoro.SelectedIndex + 1) Then
-			cmbRoozShoro.SelectedIndex = Shamsi.GetDaysInMonth(cmbSalShoro.SelectedIndex + 1300, cmbMahShoro.SelectedIndex + 1) - 1
+		Call PorKardanRoozMah(cmbSalShoro.SelectedIndex + KaranPaeinSalShamsi, cmbMahShoro.SelectedIndex + 1, cmbRoozShoro)
+		If rooz > Shamsi.GetDaysInMonth(cmbSalShoro.SelectedIndex + KaranPaeinSalShamsi, cmbMahShoro.SelectedIndex + 1) Then
+			cmbRoozShoro.SelectedIndex = Shamsi.GetDaysInMonth(cmbSalShoro.SelectedIndex + KaranPaeinSalShamsi, cmbMahShoro.SelectedIndex + 1) - 1
 		Else
 			cmbRoozShoro.SelectedIndex = rooz - 1
 		End If
@@ -454,9 +454,9 @@ Partial Public Class SabtBarnamehKari
 	Private Sub cmbSalPayan_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles cmbSalPayan.SelectionChanged
 		If cmbMahPayan.SelectedIndex = -1 Then Exit Sub
 		Dim rooz As Integer = cmbRoozPayan.SelectedIndex + 1
-		Call PorKardanRoozMah(cmbSalPayan.SelectedIndex + 1300, cmbMahPayan.SelectedIndex + 1, cmbRoozPayan)
-		If rooz > Shamsi.GetDaysInMonth(cmbSalPayan.SelectedIndex + 1300, cmbMahPayan.SelectedIndex + 1) Then
-			cmbRoozPayan.SelectedIndex = Shamsi.GetDaysInMonth(cmbSalPayan.SelectedIndex + 1300, cmbMahPayan.SelectedIndex + 1) - 1
+		Call PorKardanRoozMah(cmbSalPayan.SelectedIndex + KaranPaeinSalShamsi, cmbMahPayan.SelectedIndex + 1, cmbRoozPayan)
+		If rooz > Shamsi.GetDaysInMonth(cmbSalPayan.SelectedIndex + KaranPaeinSalShamsi, cmbMahPayan.SelectedIndex + 1) Then
+			cmbRoozPayan.SelectedIndex = Shamsi.GetDaysInMonth(cmbSalPayan.SelectedIndex + KaranPaeinSalShamsi, cmbMahPayan.SelectedIndex + 1) - 1
 		Else
 			cmbRoozPayan.SelectedIndex = rooz - 1
 		End If

@@ -63,7 +63,7 @@ Partial Public Class TaghvimMahaneh
     Private Sub ExecutedMahGhabl(sender As Object, e As ExecutedRoutedEventArgs)
         If Me.MahEntekhaby > 1 Then
             AmadehSaziRoozha(Me.SalEntekhaby, Me.MahEntekhaby - 1)
-        ElseIf Me.SalEntekhaby > 1300 Then
+        ElseIf Me.SalEntekhaby > TaghvimShamsi.KaranPaeinSalShamsi Then
             AmadehSaziRoozha(Me.SalEntekhaby - 1, 12)
         End If
     End Sub
@@ -71,7 +71,7 @@ Partial Public Class TaghvimMahaneh
     Private Sub ExecutedMahBaad(sender As Object, e As ExecutedRoutedEventArgs)
         If Me.MahEntekhaby < 12 Then
             AmadehSaziRoozha(Me.SalEntekhaby, Me.MahEntekhaby + 1)
-        ElseIf Me.SalEntekhaby < 1499 Then
+        ElseIf Me.SalEntekhaby < TaghvimShamsi.KaranBalaSalShamsi Then
             AmadehSaziRoozha(Me.SalEntekhaby + 1, 1)
         End If
     End Sub

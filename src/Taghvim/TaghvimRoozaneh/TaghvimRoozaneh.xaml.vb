@@ -130,7 +130,7 @@ Partial Public Class TaghvimRoozaneh
     Public Sub AmadehSazi(ByVal mDate As DateTime)
         ' Only Persian years 1300 to 1499 are drawn. Any other date returns here and leaves the
         ' panel, the stored date and the popup as they were.
-        If Shamsi.GetYear(mDate) > 1499 Or Shamsi.GetYear(mDate) < 1300 Then Exit Sub
+        If Shamsi.GetYear(mDate) > KaranBalaSalShamsi Or Shamsi.GetYear(mDate) < KaranPaeinSalShamsi Then Exit Sub
         Wiki.IsOpen = False
         ' This rebuilds the date from its Gregorian day parts, dropping the time of day. Without
         ' it, the exact equality tests against Today.Date below would never match a date that

@@ -164,7 +164,7 @@ Public Class TaghvimSalaneh
 
     Private Sub ExecutedSalGhabl(sender As Object, e As ExecutedRoutedEventArgs)
         ' Stepping back stops at 1300. At the limit nothing is refreshed.
-        If SalEntekhaby > 1300 Then
+        If SalEntekhaby > KaranPaeinSalShamsi Then
             SalEntekhaby -= 1
             AmadeSazi()
         End If
@@ -183,7 +183,7 @@ Public Class TaghvimSalaneh
 
     Private Sub ExecutedSalBaad(sender As Object, e As ExecutedRoutedEventArgs)
         ' Stepping forward stops at 1499.
-        If SalEntekhaby < 1499 Then
+        If SalEntekhaby < KaranBalaSalShamsi Then
             SalEntekhaby += 1
             AmadeSazi()
         End If
