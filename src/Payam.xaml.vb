@@ -160,8 +160,6 @@ Partial Public Class Payam
 
     Private Sub HazfPayam()
         Dim Item = FehrestPaymHa.Item(ShomarehKonoony)
-        Dim ZamanYadavari As New Date(DateAndTime.Now.Year, DateAndTime.Now.Month, DateAndTime.Now.Day, DateAndTime.Now.Hour, DateAndTime.Now.Minute, 0)
-        ZamanYadavari = ZamanYadavari.AddMinutes(My.Settings.DaghighehMoallagh)
         HazfPayamAzFehrestEntezar(Item.IDYadavari)
         HazfPayamAzYadavari(Item.IDYadavari)
         ' SMS and online-calendar entries are removed only when the reminder has one.

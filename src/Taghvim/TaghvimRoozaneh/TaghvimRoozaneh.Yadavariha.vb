@@ -41,9 +41,6 @@ Partial Public Class TaghvimRoozaneh
 
         Dim stl As Style = FindResource("btnYadavariRoozaneh") ' as Style
 
-        Dim Calendar As System.Globalization.Calendar
-        Calendar = New System.Globalization.GregorianCalendar
-
         ' This is a deferred query, re-run against the current state of xmlYadavariha each
         ' time it is enumerated, which is what lets the Remove calls below narrow it. An item
         ' passes only if its start date is on or before the selected day and its end date is
@@ -647,18 +644,6 @@ Partial Public Class TaghvimRoozaneh
             mss = Nothing
 
         Next
-
-        If grd.Name = "grd1" Then
-
-            Dim meridiem As String
-            If Now.Hour.ToString("00") > 12 Then
-                meridiem = "pm"
-            Else
-                meridiem = "am"
-            End If
-
-            meridiem = Nothing
-        End If
 
         iTaghvim.Clear()
         sotoonMotaneghyerYadavari.Clear()
