@@ -117,7 +117,7 @@ Partial Public Class ImportFromGoogleCalendar
         item.Add(New System.Xml.Linq.XElement(ns + "TarikhShoro", TarikhShoro))
         item.Add(New System.Xml.Linq.XElement(ns + "TarikhPayan", TarikhPayan))
         item.Add(New System.Xml.Linq.XElement(ns + "Tekrar", CByte(0)))
-        item.Add(New System.Xml.Linq.XElement(ns + "Vazeyat", CByte(Vazeyat)))
+        item.Add(New System.Xml.Linq.XElement(ns + "Vazeyat", Vazeyat))
         Dim GooCalID As Guid = Guid.NewGuid()
         Dim tarYadavariha() As Date = TarikhYadavari.MohasebehTarikhHayYadavariKamel
         Dim Bazeh As Long = Math.Abs(DateDiff(DateInterval.Minute, New Date(Now.Year, Now.Month, Now.Day, TarikhShoro.Hour, TarikhShoro.Minute, 0), New Date(Now.Year, Now.Month, Now.Day, TarikhPayan.Hour, TarikhPayan.Minute, 0), FirstDayOfWeek.Saturday, FirstWeekOfYear.Jan1))
@@ -180,11 +180,11 @@ Partial Public Class ImportFromGoogleCalendar
                 item.Add(New System.Xml.Linq.XAttribute("Matn", Matn))
                 item.Add(New System.Xml.Linq.XAttribute("Koja", Koja))
                 item.Add(New System.Xml.Linq.XAttribute("IDDasteh", IDGorooh.ToString))
-                item.Add(New System.Xml.Linq.XAttribute("TarikhYadavari", CDate(TYadavari).ToString("s")))
+                item.Add(New System.Xml.Linq.XAttribute("TarikhYadavari", TYadavari.ToString("s")))
                 item.Add(New System.Xml.Linq.XAttribute("TamamRooz", TamamRooz))
-                Dim tarPayan As Date = CDate(TYadavari).AddMinutes(BazehZamany)
+                Dim tarPayan As Date = TYadavari.AddMinutes(BazehZamany)
                 item.Add(New System.Xml.Linq.XAttribute("TarikhYadavariPayan", tarPayan.ToString("s")))
-                item.Add(New System.Xml.Linq.XAttribute("Vazeyat", CSByte(32)))
+                item.Add(New System.Xml.Linq.XAttribute("Vazeyat", CSByte(TavabeGooCal.VazeyatYadaravriGoogle.ErsalShodeh)))
                 itemRoot.Add(item)
                 tarPayan = Nothing
             End If
