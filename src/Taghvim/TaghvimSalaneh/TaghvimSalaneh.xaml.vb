@@ -287,10 +287,10 @@ Public Class TaghvimSalaneh
     ''' after load.
     ''' </summary>
     Private Sub TaghvimSalaneh_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Dim MainGrid As Storyboard = DirectCast(FindResource("EffectPage"), Storyboard)
-        If MainGrid IsNot Nothing AndAlso Not MahHaDarEffect Then
+        Dim EffectPage As Storyboard = DirectCast(FindResource("EffectPage"), Storyboard)
+        If EffectPage IsNot Nothing AndAlso Not MahHaDarEffect Then
             MahHaDarEffect = True
-            AddHandler MainGrid.Completed, Sub()
+            AddHandler EffectPage.Completed, Sub()
                                                ' The tiles and lines of an earlier load go, and
                                                ' are built again with their click handlers.
                                                grdMahHa.Children.Clear()
@@ -412,15 +412,12 @@ Public Class TaghvimSalaneh
     ''' grdMahHa until the storyboard of the next load rebuilds them.
     ''' </summary>
     Private Sub TaghvimSalaneh_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
-        Dim i As Integer = 1
         For Each mah In grdMahHa.Children
             If TypeOf mah Is TaghvimYekMaHeh Then
                 RemoveHandler DirectCast(mah, TaghvimYekMaHeh).RoozClickShod, AddressOf RoozClickShod
                 RemoveHandler DirectCast(mah, TaghvimYekMaHeh).MahClickShod, AddressOf MahClickShod
-                i += 1
             End If
         Next
-        i = Nothing
     End Sub
 
     ''' <summary>
