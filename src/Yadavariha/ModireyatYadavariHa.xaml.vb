@@ -244,27 +244,27 @@ Public Class ModireyatYadavariHa
             ' With a single match, the status of that SMS is shown. With several, the user is
             ' pointed to the details view.
             Select Case CStr(ItemsSMS.@Vazeyat)
-                Case 127
+                Case TavabeSMS.VazeyatSMSDarBanameh.HamahangSaziNashodeh
                     StrAkharinVazeyat = "هماهنگ نشده"
-                Case -127
+                Case TavabeSMS.VazeyatSMSDarBanameh.PakNashodeh
                     StrAkharinVazeyat = "حذف نشده"
-                Case 31
+                Case TavabeSMS.BargashtiTavabeSMS.DarEntezarErsal
                     StrAkharinVazeyat = "در انتظار ارسال"
-                Case 30
+                Case TavabeSMS.BargashtiTavabeSMS.DarHalErsal
                     StrAkharinVazeyat = "در حال ارسال"
-                Case 33
+                Case TavabeSMS.BargashtiTavabeSMS.DarSafErsal
                     StrAkharinVazeyat = "در صف ارسال"
-                Case 32
+                Case TavabeSMS.BargashtiTavabeSMS.ErsalShodeh
                     StrAkharinVazeyat = "ارسال شده"
-                Case 35
+                Case TavabeSMS.BargashtiTavabeSMS.NarisdehBeGooshy
                     StrAkharinVazeyat = "نرسیده به گوشی"
-                Case 37
+                Case TavabeSMS.BargashtiTavabeSMS.NarisdehBeMokhaberat
                     StrAkharinVazeyat = "نرسیده به مخابرات"
-                Case 34
+                Case TavabeSMS.BargashtiTavabeSMS.ResidehbeGooshy
                     StrAkharinVazeyat = "رسیده به گوشی"
-                Case 36
+                Case TavabeSMS.BargashtiTavabeSMS.ResidehBeMokhaberat
                     StrAkharinVazeyat = "رسیده به مخابرات"
-                Case -34
+                Case TavabeSMS.BargashtiTavabeSMS.Natijeh
                     StrAkharinVazeyat = "عدم دسترسی به خاصیت"
             End Select
             Return StrAkharinVazeyat
@@ -417,11 +417,11 @@ Public Class ModireyatYadavariHa
                 Vazeyat = Serversms.NatijehSMSZamanDar(My.Settings.NamKarbariSMS, My.Settings.RamzSMS, CInt(Item.@Yekta))
                 If CInt(Vazeyat) > 0 Then
                     If Vazeyat = 1 Then
-                        Item.@Vazeyat = 30
+                        Item.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.DarHalErsal
                     ElseIf Vazeyat = 2 Then
-                        Item.@Vazeyat = 31
+                        Item.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.DarEntezarErsal
                     ElseIf Vazeyat = 3 Then
-                        Item.@Vazeyat = 32
+                        Item.@Vazeyat = TavabeSMS.BargashtiTavabeSMS.ErsalShodeh
                     End If
                 Else
                     ' A zero or negative reply is sent to the catch block so that it is shown as
@@ -435,7 +435,7 @@ Public Class ModireyatYadavariHa
                     Try
                         txtKhata = TabdilBargashtySMSBeTozih(Vazeyat)
                         ' A reply of -30 sets the flag checked before the Login dialog.
-                        If Vazeyat = -30 Then
+                        If Vazeyat = TavabeSMS.BargashtiTavabeSMS.Login Then
                             vazeyatDerYaftShod = True
                         End If
                     Catch
@@ -571,7 +571,7 @@ Public Class ModireyatYadavariHa
             ' An SMS with status 127 has not yet been synchronised with the server, so it is
             ' dropped locally. Every other SMS is kept and marked -127 so that a later
             ' synchronisation can remove it on the server side.
-            If CDbl(ItemsSMS.ElementAt(i).@Vazeyat) = 127 Then
+            If CDbl(ItemsSMS.ElementAt(i).@Vazeyat) = TavabeSMS.VazeyatSMSDarBanameh.HamahangSaziNashodeh Then
                 ItemsSMS.ElementAt(i).Remove()
             Else
                 'اگر یادآوری هنوز سر زمان نرسیده باشد، پس لازم است پس از اتمام کار برنامه انها بطور خودکار هماهنگ شود
@@ -579,7 +579,7 @@ Public Class ModireyatYadavariHa
                     My.Settings.NiazBeHamgamSazi = True
                     My.Settings.Save()
                 End If
-                ItemsSMS.ElementAt(i).@Vazeyat = -127
+                ItemsSMS.ElementAt(i).@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.PakNashodeh
             End If
         Next
         xDocSMS.Save(FileManKojast & "\SMS\SMS.xml")
@@ -593,10 +593,10 @@ Public Class ModireyatYadavariHa
         For i As Integer = c To 0 Step -1
             ' Calendar items follow the same 127 and -127 rule as SMS items. Every marked item
             ' sets the calendar synchronisation flag, whatever its date.
-            If CDbl(ItemsGooCal.ElementAt(i).@Vazeyat) = 127 Then
+            If CDbl(ItemsGooCal.ElementAt(i).@Vazeyat) = TavabeGooCal.VazeyatYadaravriGoogle.HamahangSaziNashodeh Then
                 ItemsGooCal.ElementAt(i).Remove()
             Else
-                ItemsGooCal.ElementAt(i).@Vazeyat = -127
+                ItemsGooCal.ElementAt(i).@Vazeyat = TavabeGooCal.VazeyatYadaravriGoogle.PakNashodeh
                 My.Settings.NiazBeHamgamSaziGoogleCalendar = True
                 My.Settings.Save()
             End If
@@ -643,7 +643,7 @@ Public Class ModireyatYadavariHa
         Dim ItemsSMS = From Item In xDocSMS.Descendants(XName.Get("Item", "http://tempuri.org/SMS.xsd")) Where Item.@TarikhSMS < Now
         Dim c As Integer = ItemsSMS.Count - 1
         For i As Integer = c To 0 Step -1
-            If CDbl(ItemsSMS.ElementAt(i).@Vazeyat) = 127 Then
+            If CDbl(ItemsSMS.ElementAt(i).@Vazeyat) = TavabeSMS.VazeyatSMSDarBanameh.HamahangSaziNashodeh Then
                 ItemsSMS.ElementAt(i).Remove()
             Else
                 'اگر یادآوری هنوز سر زمان نرسیده باشد، پس لازم است پس از اتمام کار برنامه انها بطور خودکار هماهنگ شود
@@ -651,7 +651,7 @@ Public Class ModireyatYadavariHa
                     My.Settings.NiazBeHamgamSazi = True
                     My.Settings.Save()
                 End If
-                ItemsSMS.ElementAt(i).@Vazeyat = -127
+                ItemsSMS.ElementAt(i).@Vazeyat = TavabeSMS.VazeyatSMSDarBanameh.PakNashodeh
             End If
         Next
         xDocSMS.Save(FileManKojast & "\SMS\SMS.xml")
@@ -662,10 +662,10 @@ Public Class ModireyatYadavariHa
         Dim ItemsGooCal = From Item In xDocGooCal.Descendants(XName.Get("Item", "http://tempuri.org/GoogleCalendar.xsd")) Where Item.@TarikhYadavari < Now
         c = ItemsGooCal.Count - 1
         For i As Integer = c To 0 Step -1
-            If CDbl(ItemsGooCal.ElementAt(i).@Vazeyat) = 127 Then
+            If CDbl(ItemsGooCal.ElementAt(i).@Vazeyat) = TavabeGooCal.VazeyatYadaravriGoogle.HamahangSaziNashodeh Then
                 ItemsGooCal.ElementAt(i).Remove()
             Else
-                ItemsGooCal.ElementAt(i).@Vazeyat = -127
+                ItemsGooCal.ElementAt(i).@Vazeyat = TavabeGooCal.VazeyatYadaravriGoogle.PakNashodeh
                 My.Settings.NiazBeHamgamSaziGoogleCalendar = True
                 My.Settings.Save()
             End If
