@@ -24,7 +24,7 @@ Partial Public Class TaghvimMahaneh
     ''' </summary>
     Public Enum TekrarYadavariEnum As Byte
         BedoonTekrar = 0
-        NamehKhas = 1
+        HarRooz = 1
         HarHaftehYekBar = 2
         Harmah = 3
         HarSal = 4

@@ -48,7 +48,7 @@ Partial Public Class TaghvimMahaneh
         AndAlso CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) <= tarikhPayan2 _
                      AndAlso (CType(r.Element(XName.Get("TarikhShoro", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli _
                  OrElse (CType(CType(r.Element(XName.Get("Tekrar", "http://tempuri.org/Yadavariha.xsd")).Value,  _
-                   Byte), TekrarYadavariEnum) = TekrarYadavariEnum.NamehKhas _
+                   Byte), TekrarYadavariEnum) = TekrarYadavariEnum.HarRooz _
              AndAlso CType(r.Element(XName.Get("TarikhPayan", "http://tempuri.org/Yadavariha.xsd")), DateTime) >= tarikhFeli))
 
 
@@ -132,28 +132,28 @@ Partial Public Class TaghvimMahaneh
                     ' day holds more reminders than it shows.
                     iTaghvim(indexOfDate).TedadBishtar += 1
 
-                Case TekrarYadavariEnum.NamehKhas
-                    Dim TarikhShoroNamehKhas As DateTime
+                Case TekrarYadavariEnum.HarRooz
+                    Dim TarikhShoroHarRooz As DateTime
                     ' The range is clipped to the grid window on both ends, so only visible days
                     ' are walked.
                     If CType(TekrarSefr.<TarikhShoro>.Value, Date) < tarikhFeli Then
-                        TarikhShoroNamehKhas = tarikhFeli
+                        TarikhShoroHarRooz = tarikhFeli
                     Else
-                        TarikhShoroNamehKhas = CDate(TekrarSefr.<TarikhShoro>.Value)
+                        TarikhShoroHarRooz = CDate(TekrarSefr.<TarikhShoro>.Value)
                     End If
-                    Dim TarikhPayanNamehKhas As DateTime
+                    Dim TarikhPayanHarRooz As DateTime
                     If CType(TekrarSefr.<TarikhPayan>.Value, Date) > tarikhPayan2 Then
-                        TarikhPayanNamehKhas = tarikhPayan2
+                        TarikhPayanHarRooz = tarikhPayan2
                     Else
-                        TarikhPayanNamehKhas = CDate(TekrarSefr.<TarikhPayan>.Value)
+                        TarikhPayanHarRooz = CDate(TekrarSefr.<TarikhPayan>.Value)
                     End If
 
                     ' The day count is the whole days between the clipped ends plus one. For
                     ' example, from the first grid day to 23:59:59 on day 41 the span has 41 whole
                     ' days, giving 42 entries.
                     Dim query = From r In _
-                                Enumerable.Range(0, ((TarikhPayanNamehKhas - TarikhShoroNamehKhas).Days) + 1) _
-                                Select TarikhShoroNamehKhas.AddDays(r)
+                                Enumerable.Range(0, ((TarikhPayanHarRooz - TarikhShoroHarRooz).Days) + 1) _
+                                Select TarikhShoroHarRooz.AddDays(r)
 
                     For Each rooz In query 'Anjamesh
 
@@ -450,7 +450,7 @@ Partial Public Class TaghvimMahaneh
         Dim YadavariAsli = From r In xmlYadavariha...<Item> _
                            Order By CDate(r.<TarikhShoro>.Value) _
                            Where CDate(r.<TarikhShoro>.Value) <= KPaeayn AndAlso CDate(r.<TarikhPayan>.Value) >= KPaeayn _
-                           AndAlso CByte(r.<Tekrar>.Value) = TekrarYadavariEnum.NamehKhas AndAlso CBool(r.<TamamRooz>.Value)
+                           AndAlso CByte(r.<Tekrar>.Value) = TekrarYadavariEnum.HarRooz AndAlso CBool(r.<TamamRooz>.Value)
         For Each Yadavari In YadavariAsli
             Dim CellPayan As Integer = Math.Min(41, (CDate(Yadavari.<TarikhPayan>.Value).Date - KPaeayn.Date).Days)
             For idCell As Integer = 0 To CellPayan
