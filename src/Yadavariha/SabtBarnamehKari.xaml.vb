@@ -220,18 +220,18 @@ Partial Public Class SabtBarnamehKari
 		End If
 	End Sub
 	Private Sub ZakhirehDarFehrestEntezar(ByVal IDYadavari As String, ByVal ZamanYadavari As Date)
-		Dim XDocSMS As XDocument = XDocument.Load(FileManKojast & "\Yadavariha\FehrestEntezar.xml")
-		Dim mNamespace As XNamespace = XDocSMS.Root.Name.NamespaceName
+		Dim XDocFehrestEntezar As XDocument = XDocument.Load(FileManKojast & "\Yadavariha\FehrestEntezar.xml")
+		Dim mNamespace As XNamespace = XDocFehrestEntezar.Root.Name.NamespaceName
 
 		Dim XElmItemEntezar As XElement = New XElement(mNamespace + "ItemEntezar", New XAttribute("IDYadavari", IDYadavari), New XAttribute("ZamanYadavari", ZamanYadavari))
-		Dim mRoot As XElement = XDocSMS.Root
+		Dim mRoot As XElement = XDocFehrestEntezar.Root
 		mRoot.Add(XElmItemEntezar)
 
-		XDocSMS.Save(FileManKojast & "\Yadavariha\FehrestEntezar.xml")
+		XDocFehrestEntezar.Save(FileManKojast & "\Yadavariha\FehrestEntezar.xml")
 
 		mNamespace = Nothing
 		mRoot = Nothing
-		XDocSMS = Nothing
+		XDocFehrestEntezar = Nothing
 	End Sub
 	Private Sub ZakhirehDarGooCal(ByVal IDGorooh As Guid, ByVal Onvan As String, ByVal Matn As String, ByVal Koja As String, ByVal TarikhYadavari() As Date, ByVal BazehZamany As Long, ByVal TamamRooz As Boolean, ByVal ZamanYadavari As Byte)
 		Dim ZamanYadavariBeDaghighe As Integer = 0
