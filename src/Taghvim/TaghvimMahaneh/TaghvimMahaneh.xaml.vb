@@ -4,6 +4,7 @@ Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
 Imports System.Windows.Media
 Imports System.Windows.Shapes
+Imports System.Windows.Threading
 
 Partial Public Class TaghvimMahaneh
     Inherits System.Windows.Controls.UserControl
